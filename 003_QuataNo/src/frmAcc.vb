@@ -1008,7 +1008,7 @@ Friend Class frmAcc
     '                       //外部変数初期設定値から引用
     '******************************
     Private Function WorkYesNo(ByVal nm As Short, ByVal SelText As String) As Short
-        Dim ButtonType As System.MsgBoxStyle    'ボタンタイプ
+        Dim ButtonType As MsgBoxStyle    'ボタンタイプ
         Dim ChngMsg As String               'Enter入力後のメッセージ
         Dim AlertTitle As String            '表示題名
         Dim Msg As String

@@ -497,7 +497,7 @@ ErrPrcs:
 			' the exit menu button so that the same data checks run as for the menu command.
 			Cancel = True
             If MsgBox("プログラムを終了してもよろしいですか。", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "ひとりで家計簿v") = MsgBoxResult.Yes Then
-                Call cmdMenu_Click(Me.cmdMenu.Item(4), New System.EventArgs())
+                Call cmdMenu_Click(Me.cmdMenu(4), New System.EventArgs())
 			End If
 			MainEventArgs.Cancel = True
 		Else
@@ -584,7 +584,7 @@ ErrPrcs:
                     ' is routed separately to button 4, the exit button.
                     menuF = KeyNum - (System.Windows.Forms.Keys.F1) + 1
                     eventArgs.Handled = True
-                    Call cmdMenu_Click(Me.cmdMenu.Item(menuF - 2), New System.EventArgs())
+                    Call cmdMenu_Click(Me.cmdMenu(menuF - 2), New System.EventArgs())
                 ''20080307sub
                 Case System.Windows.Forms.Keys.F9
                     eventArgs.Handled = True
@@ -594,10 +594,10 @@ ErrPrcs:
                     Call cmdAccSel_Click(Me.cmdAccSel, New System.EventArgs())
                 Case System.Windows.Forms.Keys.F11
                     eventArgs.Handled = True
-                    Call cmdTool_Click(Me.cmdTool.Item(1), New System.EventArgs())
+                    Call cmdTool_Click(Me.cmdTool(1), New System.EventArgs())
                 Case System.Windows.Forms.Keys.F12
                     eventArgs.Handled = True
-                    Call cmdMenu_Click(Me.cmdMenu.Item(4), New System.EventArgs())
+                    Call cmdMenu_Click(Me.cmdMenu(4), New System.EventArgs())
 
                     '***文字・ＣＯＭＢＯ	「ヘルプ」
                 Case System.Windows.Forms.Keys.Z

@@ -870,7 +870,7 @@ Label:
 
         With Grid
 
-            .BackColor = ColorTranslator.FromOle(GridSelBack)
+            .BackColor = ColorTranslator.FromOle(Color205.GridSelBack)
 
             ''行の取り出し
             ' ＩＢコントロールの行と異なる可能性があるため、コントロールの行を求めなおす

@@ -306,4 +306,7 @@ Friend Class frmPr
     End Sub
 
 
+    'SKELETON
+    Private Sub SetPrTitleDate(ByVal DinQ As Short, ByVal Dnam() As String, ByRef dt() As String, ByVal DinQ2 As Short, ByVal Dnam2() As String, ByRef dt2() As String, ByRef OptNm As Short, ByVal msg As String, ByVal ttl As String, ByVal ColQ As Short)
+    End Sub
 End Class

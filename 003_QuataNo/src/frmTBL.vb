@@ -34,6 +34,7 @@ Friend Class frmTBL
     Friend lstITEM(1) As ListBox
     Friend cmdTool() As Button
 
+    Private Const ColMain As Integer = -2   ' -2=色を変更しない
     Private Const cmdToolBtnQ As Short = 5
     Private Const AddNm As Short = 1
     Private Const ChngNm As Short = 2

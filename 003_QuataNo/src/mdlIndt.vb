@@ -238,7 +238,7 @@ Module mdlIndt
 
         Win = frmMain
 
-        If Font205.InitializedFlag = False Then Font205 = Font205Default()
+        If Font205.InitializedFlag = False Then Font205 = Font205Default
         If Font205.InitializedFlag = False Then Font205.Initialize()
 
         Win.Font = Font205.FontM
@@ -264,7 +264,7 @@ Module mdlIndt
         Dim Win As frmMain
         ' 変化すべき色 id = -2  
 
-        If Color205.InitializedFlag = False Then Color205 = Color205Default()
+        If Color205.InitializedFlag = False Then Color205 = Color205Default
 
         Win = frmMain
 
@@ -1938,6 +1938,22 @@ Module mdlIndt
         HhaInf.DspYear2 = y2 : HhaInf.DspMonth2 = M2 : HhaInf.DspDay2 = d2
 
     End Sub
+
+    'SKELETON
+    Friend Function HhaRead(ByRef HhaInf As HhaInfStrct, ByRef DataQ As Short, ByRef HHA() As HhaStrct, ByVal flag As Short) As Short
+        Return 0
+    End Function
+    Friend Function HhaWrite(ByRef HhaInf As HhaInfStrct, ByVal DataQ As Short, ByRef HHA() As HhaStrct) As Short
+        Return 0
+    End Function
+    Private Sub HhaInfSub(ByVal Year As Short, ByRef o As Short, ByRef HhaInf As HhaInfStrct)
+    End Sub
+    Public Function ChangeHha(ByVal flag As Short, ByVal year As Short, ByVal month As Short) As Short
+        Return 0
+    End Function
+    Public Function InDtRestart(ByRef HhaInf As HhaInfStrct) As Short
+        Return 0
+    End Function
 
     Public Class MyDataGrid : Inherits DataGrid
         Public Sub SetTopRow(ByVal rowNum As Integer)

@@ -1356,4 +1356,7 @@ ChkLbl:
 
 	End Sub
 
+	'SKELETON
+	Private Sub MxInit2()
+	End Sub
 End Module

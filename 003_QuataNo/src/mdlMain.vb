@@ -1468,6 +1468,13 @@ Ext_Renamed:
 
 	End Function
 
+	'SKELETON
+	Public Function SetNowPrName(ByVal PrName As String) As Short
+		Return 0
+	End Function
+	Friend Sub PrintHhaData(ByRef PrTitle As String, ByRef PrUsrName As String, ByRef PPsize As Short, ByRef PrBaseX As Short, ByRef PrBaseY As Short)
+	End Sub
+
 	Private Function PrinterSelect(argPrinterName As String) As String
 		Dim Prt() As String = Nothing
 		Dim Kick As Short
@@ -2190,7 +2197,7 @@ Ext_Renamed:
 		End Select
 	End Sub
 
-	Private Sub GetWinSize(ByRef TitleHt As Integer, ByRef MenuHt As Integer, ByRef FrameWd As Integer)
+	Friend Sub GetWinSize(ByRef TitleHt As Integer, ByRef MenuHt As Integer, ByRef FrameWd As Integer)
 		' The system metric indexes 4, 15 and 33 are the caption height, menu height and frame
 		' height. Nine pixels are added to the caption height.
 		TitleHt = BaseLib205.GetSystemMetrics(4)
