@@ -22,7 +22,7 @@ Public Class DataGrid205Tests
     <Fact> Public Sub GetDataLeavesOutTrailingBlankRows()
         Dim g As New DataGrid205.DataGrid205
         g.MatrixSet(2, 5, 1)
-        ' Data(item, row): row 5 is past the grid and dropped, row 4 is blank, empty cells read as Nothing.
+        ' Data(item, row), from 0: row 5 is past the grid and dropped, row 4 holds a blank only; empty cells read as Nothing.
         Dim d(1, 5) As String
         d(0, 0) = "a" : d(1, 0) = "b" : d(0, 2) = "c" : d(1, 3) = "d" : d(0, 4) = " " : d(0, 5) = "x"
         g.SetData(d)
