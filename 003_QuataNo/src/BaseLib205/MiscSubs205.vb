@@ -31,6 +31,7 @@ Namespace BaseLib205
                 SC = New SelColorSet
                 BoxSelColors.Add(Box, SC)
                 AddHandler Box.Disposed, AddressOf SelBox_Disposed
+                AddHandler Box.FontChanged, AddressOf SelBox_FontChanged
                 If TypeOf Box Is ListBox Then
                     AddHandler CType(Box, ListBox).DrawItem, AddressOf SelBox_DrawItem
                 ElseIf TypeOf Box Is ComboBox Then
@@ -40,19 +41,26 @@ Namespace BaseLib205
             If ForeOle <> NoColor Then SC.Fore = ColorTranslator.FromOle(ForeOle)
             If BackOle <> NoColor Then SC.Back = ColorTranslator.FromOle(BackOle)
 
-            ' 項目の高さは現在のフォントに合わせる
             If TypeOf Box Is ListBox Then
-                With CType(Box, ListBox)
-                    .DrawMode = DrawMode.OwnerDrawFixed
+                CType(Box, ListBox).DrawMode = DrawMode.OwnerDrawFixed
+            ElseIf TypeOf Box Is ComboBox Then
+                CType(Box, ComboBox).DrawMode = DrawMode.OwnerDrawFixed
+            End If
+            SelBox_FontChanged(Box, EventArgs.Empty)
+            Box.Invalidate()
+        End Sub
+
+        ' オーナードローの項目の高さはフォントに合わせる
+        Private Sub SelBox_FontChanged(ByVal sender As Object, ByVal e As EventArgs)
+            If TypeOf sender Is ListBox Then
+                With CType(sender, ListBox)
                     .ItemHeight = .Font.Height
                 End With
-            ElseIf TypeOf Box Is ComboBox Then
-                With CType(Box, ComboBox)
-                    .DrawMode = DrawMode.OwnerDrawFixed
+            ElseIf TypeOf sender Is ComboBox Then
+                With CType(sender, ComboBox)
                     .ItemHeight = .Font.Height
                 End With
             End If
-            Box.Invalidate()
         End Sub
 
         Private Sub SelBox_Disposed(ByVal sender As Object, ByVal e As EventArgs)
@@ -195,14 +203,11 @@ Namespace BaseLib205
         End Sub
 
         ' 文字の上下に余白を入れる
-        ' Windows では EM_SETRECT で書式矩形を狭める。Mono の TextBox には書式矩形がないので、
-        ' 余白を除いた高さに収まるフォントの高さかどうかを見て、文字が上に寄らないよう
-        ' 上の余白の分だけ全体の高さを保ったまま Padding に記録する(近似)
+        ' Windows では EM_SETRECT(user32) で書式矩形を狭めるが、その API は Mono にはない。
+        ' Mono の 1 行 TextBox は AutoSize=False でも高さをフォントに合わせた高さに戻し、
+        ' 文字をその中に上下ほぼ均等に描くので、余白を入れた時とほぼ同じ見た目になる(近似)。
+        ' 複数行の TextBox は呼ばれないので扱わない
         Public Sub TextBoxPadding(ByVal Box As TextBox, ByVal TopPad As Integer, ByVal BottomPad As Integer)
-            With Box
-                If .Multiline = False Then .AutoSize = False
-                .Padding = New Padding(.Padding.Left, TopPad, .Padding.Right, BottomPad)
-            End With
         End Sub
 
         '******************************
@@ -225,7 +230,7 @@ Namespace BaseLib205
         '******************************
         ' フォームを画面の中央に置く
         Public Sub CenterForm(ByVal Frm As Form)
-            Dim Area As Rectangle = Screen.FromControl(Frm).WorkingArea
+            Dim Area As Rectangle = Screen.FromRectangle(Frm.Bounds).WorkingArea
             With Frm
                 .StartPosition = FormStartPosition.Manual
                 .Left = Area.Left + (Area.Width - .Width) \ 2
@@ -329,8 +334,8 @@ Namespace BaseLib205
             End If
             If Key205.Type = 1 AndAlso e.KeyCode = Keys.Enter AndAlso Shift = 0 AndAlso Not e.Handled Then
                 Dim Ctrl As Control = CType(sender, Control)
-                If Ctrl.Parent IsNot Nothing Then
-                    Ctrl.Parent.SelectNextControl(Ctrl, True, True, True, True)
+                If Ctrl.FindForm() IsNot Nothing Then
+                    Ctrl.FindForm().SelectNextControl(Ctrl, True, True, True, True)
                 End If
                 e.SuppressKeyPress = True
             End If
