@@ -1,0 +1,16 @@
+Option Strict On
+Option Explicit On
+
+Namespace My
+
+    Partial Friend Class MyApplication
+
+        ' 起動フォーム: モジュールは frmMain の既定インスタンスを使うため、それを渡す
+        <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = Global.QuataNo.frmMain
+        End Sub
+
+    End Class
+
+End Namespace
