@@ -1356,7 +1356,176 @@ ChkLbl:
 
 	End Sub
 
-	'SKELETON
+	'------------------------------------------------------------
+	'     オプション設定画面の作成（タブページと行ごとのコントロール）
 	Private Sub MxInit2()
+		Dim i As Short, pg As Short
+		Dim Fwidth As Integer, Fheigh As Integer
+		Dim w As Integer, h As Integer
+		Dim LblWidth As Integer      'ラベル列の幅
+		Dim InLeft As Integer        '入力コントロールの左位置
+		Dim LinPitch As Integer      '行の間隔
+		Dim PgWidth As Integer, PgHeight As Integer
+		Dim NowTop As Integer
+		Dim ImgF As Image
+
+		Dim Dtl As frmINI
+		Dtl = frmINI
+
+		' DspLinQ 行ごとに１ページ（18行なら２ページ）
+		TabQ = (MX.DataQ + MX.DspLinQ - 1) \ MX.DspLinQ
+
+		With Dtl
+			.Icon = MainIcon
+			.tabIni = New TabControl
+			ReDim .tpgIni(TabQ - 1)
+			For pg = 0 To TabQ - 1
+				.tpgIni(pg) = New TabPage
+				.tpgIni(pg).Text = " ページ" & Format(pg + 1) & " "
+			Next
+			.tabIni.TabPages.AddRange(.tpgIni)
+			.Controls.Add(.tabIni)
+
+			ReDim .lblData(MX.DataQ - 1)
+			ReDim .cboData(MX.DataQ - 1)
+			ReDim .txtData(MX.DataQ - 1)
+			ReDim .cmdData(MX.DataQ - 1)
+			ReDim .ChkData(MX.DataQ - 1)
+		End With
+		ReDim cmdDataBfr(MX.DataQ - 1)
+
+		' フォントを先に決めて、文字サイズから配置を計算する
+		Call SetCtrlFont(MX.DataQ)
+		GetStringSize(Dtl, "漢", Font205.FontS.Name, Font205.FontS.Size, Fheigh, Fwidth)
+		LinPitch = Fheigh * 2
+
+		' ラベル列の幅 = ラベル付きの行で最長の項目名
+		LblWidth = 0
+		For i = 0 To MX.DataQ - 1
+			Select Case i
+				Case MX.FstMonthQNm, MX.IoDspSizeNm, MX.FormColorTypeNm, _
+				     MX.OnePtHelpFNm, MX.TaxCalcTypeNm, _
+				     MX.MaxOnDataQNm, MX.TaxRatioNm, MX.FormBgImageFileNm
+					GetStringSize(Dtl, MX.LineName(i), Font205.FontS.Name, Font205.FontS.Size, h, w)
+					LblWidth = IsMax(LblWidth, w)
+			End Select
+		Next
+		InLeft = Fwidth + LblWidth + Fwidth
+
+		PgWidth = 0
+		For i = 0 To MX.DataQ - 1
+			pg = i \ MX.DspLinQ
+			NowTop = CInt(Fheigh * 0.8) + (i Mod MX.DspLinQ) * LinPitch
+
+			Select Case i
+				Case MX.FstMonthQNm, MX.IoDspSizeNm, MX.FormColorTypeNm, _
+				     MX.OnePtHelpFNm, MX.TaxCalcTypeNm
+					Dtl.lblData(i) = New Label
+					Call MxInitSub(Dtl.lblData(i), i, NowTop + 3, Fwidth, Dtl.tpgIni(pg))
+
+					Dtl.cboData(i) = New ComboBox
+					Dtl.cboData(i).DropDownStyle = ComboBoxStyle.DropDownList
+					Call MxInitSub(Dtl.cboData(i), i, NowTop, InLeft, Dtl.tpgIni(pg))
+					Call SetIniCboBox(Dtl.cboData(i), i, Fwidth)
+					PgWidth = IsMax(PgWidth, Dtl.cboData(i).Right)
+
+				Case MX.MaxOnDataQNm, MX.TaxRatioNm
+					Dtl.lblData(i) = New Label
+					Call MxInitSub(Dtl.lblData(i), i, NowTop + 3, Fwidth, Dtl.tpgIni(pg))
+
+					' 数字のみ（桁数は上限値の桁数）
+					Dtl.txtData(i) = New MaskedTextBox
+					Dtl.txtData(i).Mask = New String("9"c, Len(MX.ItCheck(i, 1)))
+					Dtl.txtData(i).PromptChar = " "c
+					Call MxInitSub(Dtl.txtData(i), i, NowTop, InLeft, Dtl.tpgIni(pg))
+					Dtl.txtData(i).Width = Fwidth * (Len(MX.ItCheck(i, 1)) + 2)
+					PgWidth = IsMax(PgWidth, Dtl.txtData(i).Right)
+
+				Case MX.FormBgImageFileNm
+					Dtl.lblData(i) = New Label
+					Call MxInitSub(Dtl.lblData(i), i, NowTop + 3, Fwidth, Dtl.tpgIni(pg))
+
+					Dtl.cmdData(i) = New Button
+					Call MxInitSub(Dtl.cmdData(i), i, NowTop - 1, InLeft, Dtl.tpgIni(pg))
+					Dtl.cmdData(i).Text = "参照..."
+					AddHandler Dtl.cmdData(i).Click, AddressOf cmdData_Click
+					PgWidth = IsMax(PgWidth, Dtl.cmdData(i).Right)
+
+				Case Else
+					Dtl.ChkData(i) = New CheckBox
+					Call MxInitSub(Dtl.ChkData(i), i, NowTop, Fwidth, Dtl.tpgIni(pg))
+					PgWidth = IsMax(PgWidth, Dtl.ChkData(i).Right)
+			End Select
+		Next
+		PgWidth = PgWidth + Fwidth
+		PgHeight = CInt(Fheigh * 0.8) * 2 + MX.DspLinQ * LinPitch
+
+		Call SetCtrlColor(MX.DataQ)
+		Call OnePtHelpSet(1)
+
+		With Dtl
+			.Text = MX.DataName
+			.FirstCtrl = .cboData(MX.IoDspSizeNm)
+
+			With .lblMsg
+				.Text = "各項目を設定して、[登録]ボタンを押してください。"
+				.Top = Fheigh
+				.Left = Fwidth
+			End With
+
+			With .tabIni
+				.Left = Fwidth
+				.Top = Dtl.lblMsg.Bottom + Fheigh \ 2
+				.Width = PgWidth + (.Width - .DisplayRectangle.Width)
+				.Height = PgHeight + (.Height - .DisplayRectangle.Height)
+			End With
+
+			' 登録・中止ボタン
+			If FkeySelF = 0 Then
+				ImgF = My.Resources.Play2
+			Else
+				ImgF = My.Resources.F12
+			End If
+			Call SetWtopButton(.cmdOK, ImgF, "登録", FkeySelF, 0, 1)
+			If FkeySelF = 0 Then
+				ImgF = My.Resources.Close
+			Else
+				ImgF = My.Resources.ESC
+			End If
+			Call SetWtopButton(.cmdCancel, ImgF, "中止", FkeySelF, 0, 1)
+
+			NowTop = .tabIni.Bottom + Fheigh \ 2
+
+			' 説明ボタン（ヘルプ枠の中、またはフォーム上）は左下
+			If BaseLib205.OnePtHelpF <> 0 Then
+				.picHelpFrame.Top = NowTop
+				.picHelpFrame.Left = .tabIni.Left
+				w = .picHelpFrame.Right
+				h = .picHelpFrame.Bottom
+			Else
+				.cmdHelp.Top = NowTop
+				.cmdHelp.Left = .tabIni.Left
+				w = .cmdHelp.Right
+				h = .cmdHelp.Bottom
+			End If
+
+			' 登録・中止は右下（説明と重なるときは右へ）
+			With .cmdOK
+				.Width = mdlMain.BsBtnWidth
+				.Height = mdlMain.BsBtnHeight
+				.Top = NowTop
+				.Left = IsMax(Dtl.tabIni.Right - .Width * 2 - 2, w + Fwidth)
+			End With
+			With .cmdCancel
+				.Width = mdlMain.BsBtnWidth
+				.Height = mdlMain.BsBtnHeight
+				.Top = NowTop
+				.Left = Dtl.cmdOK.Right + 2
+			End With
+
+			.ClientSize = New Size(IsMax(.tabIni.Right, .cmdCancel.Right) + Fwidth, _
+			  IsMax(h, .cmdOK.Bottom) + Fheigh)
+		End With
+
 	End Sub
 End Module
