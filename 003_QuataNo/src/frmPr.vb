@@ -306,7 +306,89 @@ Friend Class frmPr
     End Sub
 
 
-    'SKELETON
+    ''' <summary>
+    ''' Builds DinQ date boxes (ColQ to a row, each followed by its label Dnam(i)) above the settings
+    ''' frame, none when DinQ = 0, and fills the title, user, paper and offset controls from
+    ''' Dnam2, dt2 and OptNm.
+    ''' </summary>
     Private Sub SetPrTitleDate(ByVal DinQ As Short, ByVal Dnam() As String, ByRef dt() As String, ByVal DinQ2 As Short, ByVal Dnam2() As String, ByRef dt2() As String, ByRef OptNm As Short, ByVal msg As String, ByVal ttl As String, ByVal ColQ As Short)
+        Dim i As Short
+        Dim x, y, w, h As Integer
+
+        Me.Text = ttl
+        lblMsg.Text = msg
+        SetCtrlFont()
+
+        ' 前回の日付入力欄を消す
+        If Not IsNothing(txtDATA) Then
+            For i = 1 To txtDATA.Length
+                Me.Controls.Remove(txtDATA(i - 1)) : txtDATA(i - 1).Dispose()
+                Me.Controls.Remove(lblDATA(i - 1)) : lblDATA(i - 1).Dispose()
+            Next i
+        End If
+        txtDATA = Nothing : lblDATA = Nothing
+        Me.DinQ = DinQ
+
+        ' 日付入力欄  [yyyy]年[mm]月[dd]日　から
+        y = lblMsg.Top + lblMsg.Height + 12
+        If DinQ > 0 Then
+            ReDim txtDATA(DinQ - 1), lblDATA(DinQ - 1)
+            If ColQ < 1 Then ColQ = DinQ
+            GetStringSize(Me, "0", Me.Font.Name, Me.Font.Size, h, w)
+            For i = 1 To DinQ
+                If (i - 1) Mod ColQ = 0 Then
+                    If i > 1 Then y = y + txtDATA(0).Height + 8
+                    x = fraSet.Left + 20
+                End If
+                txtDATA(i - 1) = New System.Windows.Forms.TextBox
+                With txtDATA(i - 1)
+                    .Text = dt(i - 1)
+                    .MaxLength = IsMax(Len(dt(i - 1)), 2)
+                    .Width = (.MaxLength + 1) * w + 8
+                    .TextAlign = HorizontalAlignment.Right
+                    .Location = New Point(x, y)
+                    .TabIndex = i - 1
+                    x = .Right + 2
+                End With
+                lblDATA(i - 1) = New System.Windows.Forms.Label
+                With lblDATA(i - 1)
+                    .AutoSize = True
+                    .Text = Dnam(i - 1)
+                    .Location = New Point(x, y + 4)
+                    x = x + .PreferredWidth + 6
+                End With
+                Me.Controls.Add(txtDATA(i - 1))
+                Me.Controls.Add(lblDATA(i - 1))
+                SetToolTip(txtDATA(i - 1), "印刷する期間の日付")
+            Next i
+            y = y + txtDATA(0).Height + 12
+        End If
+
+        ' 設定
+        fraSet.Top = y
+        fraSet.TabIndex = DinQ
+        lblTitle.Text = Dnam2(0) : lblUsr.Text = Dnam2(1)
+        txtTitle.Text = dt2(0) : txtUsr.Text = dt2(1)
+        txtPosLeft.Text = dt2(2) : txtPosTop.Text = dt2(3)
+        If OptNm = 1 Then
+            optPPsizeB5.Checked = True
+        Else
+            optPPsizeA4.Checked = True
+        End If
+        SetToolTip(txtTitle, "印刷する表題")
+        SetToolTip(txtUsr, "印刷するユーザ名")
+        SetToolTip(txtPosLeft, "印字を始める位置を左から桁数で補正します(0～30)")
+        SetToolTip(txtPosTop, "印字を始める位置を上から行数で補正します(0～30)")
+        SetToolTip(cmdPrinter, "プリンタの設定 [F11]")
+        SetToolTip(cmdOK, "印刷を開始します [F12]")
+        SetToolTip(cmdCancel, "印刷を中止します [Esc]")
+        SetToolTip(cmdHelp, "説明 [F1]")
+
+        ' ボタンとフォームの大きさ
+        y = fraSet.Bottom + 9
+        cmdHelp.Top = y : cmdPrinter.Top = y : cmdOK.Top = y : cmdCancel.Top = y
+        Me.ClientSize = New Size(IsMax(fraSet.Right + 28, lblMsg.Right + 28), cmdOK.Bottom + 16)
+
+        SetCtrlColor(DinQ)
     End Sub
 End Class

@@ -1468,11 +1468,180 @@ Ext_Renamed:
 
 	End Function
 
-	'SKELETON
+	' 設定のプリンターを選択する。無い場合は既定のプリンターのままで -1
 	Public Function SetNowPrName(ByVal PrName As String) As Short
+		Dim nm As String
+
+		nm = PrinterSelect(PrName)
+		If nm = "" Then Return -1
+		mdlDvPr.pdcPrinter.PrinterSettings.PrinterName = nm
 		Return 0
 	End Function
+
+	' 入出金データの印刷
+	' 日付範囲・タイトル・ユーザ名・用紙・印字位置を入力し、その範囲のデータを1ページ A4:55行 B5:52行で印刷する
 	Friend Sub PrintHhaData(ByRef PrTitle As String, ByRef PrUsrName As String, ByRef PPsize As Short, ByRef PrBaseX As Short, ByRef PrBaseY As Short)
+		Const Ttl As String = "入出金データの印刷"
+		Dim Year1, Month1, Day1, Year2, Month2, Day2 As Short
+		Dim PrInf As HhaInfStrct
+		Dim RdQ As Short
+		Dim RdHha() As HhaStrct = Nothing
+		Dim PrHha() As HhaStrct
+		Dim PrQ, Nm As Integer
+		Dim Result, i, k, r As Short
+
+		If PrintDateIn(Year1, Month1, Day1, Year2, Month2, Day2, PrTitle, PrUsrName, PPsize, PrBaseX, PrBaseY) < 0 Then Exit Sub
+
+		' 範囲の月を読込む(画面のデータはそのまま)
+		PrInf = HhaInf
+		PrInf.NowYear = Year1 : PrInf.NowMonth = Month1
+		PrInf.NowMonthQ = (Year2 - Year1) * 12 + Month2 - Month1 + 1
+		Result = HhaRead(PrInf, RdQ, RdHha, 1)
+		If Result = 1 Then Exit Sub     ' メッセージ表示済み
+		If Result <> 0 Then
+			frmMSG.MsgOK("入出金ﾃﾞｰﾀの読込みに失敗しました", Ttl, frmMain, 0, 0)
+			Exit Sub
+		End If
+
+		' 日付の範囲内のデータ
+		ReDim PrHha(RdQ)
+		PrQ = 0
+		For i = 1 To RdQ
+			With RdHha(i - 1)
+				If CmpYrMtDy(.year, .Month, .day, Year1, Month1, Day1) >= 0 And CmpYrMtDy(.year, .Month, .day, Year2, Month2, Day2) <= 0 Then
+					PrHha(PrQ) = RdHha(i - 1)
+					PrQ = PrQ + 1
+				End If
+			End With
+		Next i
+		If PrQ = 0 Then
+			frmMSG.MsgOK("該当するデータがありません。", Ttl, frmMain, 0, 0)
+			Exit Sub
+		End If
+
+		' 列 年月日 項目名 内訳・備考 店名・相手先 入金 出金 残高 の桁数(半角)、列の間は1桁
+		Dim ColW() As Short = {8, ItemLen, BrkDnLen, ShopLen, 11, 11, 11}
+		Dim ColNm() As String = {"年月日", "項目名", "内訳・備考", "店名・相手先", "入金", "出金", "残高"}
+		Dim ColQ As Short = ColW.Length
+		Dim WidthTtl As Short = 0
+		For k = 1 To ColQ
+			WidthTtl = WidthTtl + ColW(k - 1) + 1
+		Next k
+
+		Dim FmDv As FmDvStrct = Nothing
+		Dim FontSize As Single
+		Dim MaxLine As Short
+		GetFmNewDt(FmDv)
+		If PPsize = 13 Then
+			FmDv.PPx = 182 : FmDv.PPy = 257 : FontSize = 7 : MaxLine = MaxPrLineQB5
+		Else
+			FmDv.PPx = 210 : FmDv.PPy = 297 : FontSize = 8 : MaxLine = MaxPrLineQA4
+		End If
+		FmDv.Drct = 0
+		FmDv.PPtype = PPsize
+
+		' 配置は画面のピクセルで計算して mm に変換する
+		Dim PrFont As System.Drawing.Font = SetNewFont("ＭＳ 明朝", FontSize)
+		Dim g As System.Drawing.Graphics = frmMain.CreateGraphics()
+		Dim FontWidth As Single = g.MeasureString("5555555555", PrFont, PointF.Empty, StringFormat.GenericTypographic).Width / 10
+		Dim FontHeight As Integer = CInt(PrFont.GetHeight(g))
+		Dim RowH As Integer = FontHeight + 2
+		Dim BaseX As Integer = CInt(PrBaseX * FontWidth)
+		Dim BaseY As Integer = PrBaseY * FontHeight
+		Dim TblW As Single = WidthTtl * FontWidth
+		Dim PrDate As String = VB.Format(Year1, "0000") & "年" & VB.Format(Month1, "00") & "月" & VB.Format(Day1, "00") & "日～" _
+								& VB.Format(Year2, "0000") & "年" & VB.Format(Month2, "00") & "月" & VB.Format(Day2, "00") & "日"
+		Dim FldText() As String
+		Dim RowQ, Page As Short
+		Dim LineY, TblY As Integer
+		Dim x As Single
+		Dim BakF As Boolean = False
+
+		frmMain.Cursor = System.Windows.Forms.Cursors.WaitCursor
+		Nm = 0 : Page = 0
+		Do
+			RowQ = Math.Min(MaxLine, PrQ - Nm)
+			' タイトル2 枠1 縦線 ColQ-1 見出しと明細 ColQ*(RowQ+1) 横線 RowQ
+			FmDv.fldQ = 3 + (ColQ - 1) + ColQ * (RowQ + 1) + RowQ
+			ReDim FmDv.FldDt(FmDv.fldQ - 1)
+			ReDim FldText(FmDv.fldQ - 1)
+			For k = 1 To FmDv.fldQ
+				DrvPrDefault(FmDv.FldDt(k - 1))
+			Next k
+
+			Page = Page + 1
+			i = 1 : LineY = BaseY
+			Result = SetPrintTitle(g, FmDv, i, FldText, BaseX, LineY, WidthTtl, FontHeight, PrTitle, PrUsrName, PrDate, Page, PrFont)
+			If Result <> 0 Then
+				BakF = True
+				Exit Do
+			End If
+
+			TblY = LineY
+			i = i + 1 : SetPrRule(FmDv.FldDt(i - 1), g, BaseX, TblY, TblW, (RowQ + 1) * RowH, 3)
+			x = BaseX
+			For k = 1 To ColQ - 1
+				x = x + (ColW(k - 1) + 1) * FontWidth
+				i = i + 1 : SetPrRule(FmDv.FldDt(i - 1), g, x, TblY, 0, (RowQ + 1) * RowH, IIf(k = 1, 3, 0))
+			Next k
+
+			For r = 0 To RowQ
+				If r > 0 Then
+					' 横線 見出しの下は太線
+					i = i + 1 : SetPrRule(FmDv.FldDt(i - 1), g, BaseX, TblY + r * RowH, TblW, 0, IIf(r = 1, 3, 0))
+				End If
+				x = BaseX + FontWidth / 2
+				For k = 1 To ColQ
+					i = i + 1
+					If r = 0 Then
+						FldText(i - 1) = ColNm(k - 1)
+					Else
+						With PrHha(Nm + r - 1)
+							Select Case k
+								Case 1 : FldText(i - 1) = VB.Format(.year Mod 100, "00") & "/" & VB.Format(.Month, "00") & "/" & VB.Format(.day, "00")
+								Case 2 : FldText(i - 1) = LeftAsc(RtrimNull(.Item), ColW(k - 1))
+								Case 3 : FldText(i - 1) = LeftAsc(RtrimNull(.BrkDn), ColW(k - 1))
+								Case 4 : FldText(i - 1) = LeftAsc(RtrimNull(.ShopName), ColW(k - 1))
+								Case 5 : FldText(i - 1) = CnvMoney(VB.Format(.InMoney, ""), 0)
+								Case 6 : FldText(i - 1) = CnvMoney(VB.Format(.OutMoney, ""), 0)
+								Case 7 : FldText(i - 1) = CnvMoney(VB.Format(.Blnc, ""), 2)
+							End Select
+						End With
+					End If
+					SetFmFont(FmDv.FldDt(i - 1), PrFont)
+					With FmDv.FldDt(i - 1)
+						.x = PixelToMM_X(x, g)
+						.y = PixelToMM_Y(TblY + r * RowH + 1, g)
+					End With
+					x = x + (ColW(k - 1) + 1) * FontWidth
+				Next k
+			Next r
+
+			Nm = Nm + RowQ
+			Result = DrvPrint(FmDv, FldText, IT.PrSheet, PrBaseX, PrBaseY, 0)
+			If Result <> 0 Then
+				BakF = True
+				Exit Do
+			End If
+		Loop While Nm < PrQ
+		g.Dispose()
+		frmMain.Cursor = System.Windows.Forms.Cursors.Default
+
+		If Not BakF Then
+			frmMSG.MsgOK(PrDate & "  印刷完了しました。", Ttl, frmMain, 0, 0)
+		End If
+	End Sub
+
+	' 罫線・枠のフィールド  位置・長さはピクセル、LineWidth 0:細線 3:太線
+	Private Sub SetPrRule(ByRef PD As DrvPrStrct, ByVal g As System.Drawing.Graphics, ByVal x As Single, ByVal y As Single, ByVal w As Single, ByVal h As Single, ByVal LineW As Short)
+		With PD
+			.FldType = 2
+			.x = PixelToMM_X(x, g)
+			.y = PixelToMM_Y(y, g)
+			.ImgWidth = PixelToMM_X(w * 10, g)
+			.ImgHeight = PixelToMM_Y(h * 10, g)
+			.LineWidth = LineW
+		End With
 	End Sub
 
 	Private Function PrinterSelect(argPrinterName As String) As String

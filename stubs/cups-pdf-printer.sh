@@ -1,0 +1,29 @@
+#!/bin/sh
+# Stand-in printer: this machine has no printer, so printouts go to a CUPS PDF queue
+# (Debian's cups + printer-driver-cups-pdf). A printed page lands as a PDF in ~/PDF of
+# the user that runs cupsd's job (see /etc/cups/cups-pdf.conf, "Out").
+# Idempotent: starts cupsd when it is not running and adds the queue "PDF" as the default
+# printer when no printer is there. Run as root (lpadmin).
+set -e
+
+PPD=/usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd
+
+if ! command -v cupsd >/dev/null 2>&1 || [ ! -f "$PPD" ]; then
+    apt-get install -y cups printer-driver-cups-pdf >/dev/null
+fi
+
+running() { lpstat -r 2>/dev/null | grep -qx "scheduler is running"; }
+
+if ! running; then
+    cupsd
+    i=0
+    until running; do
+        i=$((i + 1)); [ $i -le 50 ] || { echo "cupsd did not start" >&2; exit 1; }
+        sleep 0.2
+    done
+fi
+
+if ! lpstat -v 2>/dev/null | grep -q .; then
+    lpadmin -p PDF -E -v cups-pdf:/ -P "$PPD"
+    lpadmin -d PDF
+fi
