@@ -449,7 +449,7 @@ Public Class DataGrid205
             '項目幅基本設定
             For i = 0 To .ColumnCount - 1
                 ' ColWidth needs at least ColumnCount entries.
-                .Columns(i).Width = ColWidth(i) '項目幅
+                .Columns(i).Width = Math.Max(ColWidth(i), .Columns(i).MinimumWidth) '項目幅 (Mono: 最小幅未満は例外)
                 Width1 = Width1 + ColWidth(i) '項目幅合計
             Next
             '行見出し表示有無

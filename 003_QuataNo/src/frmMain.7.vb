@@ -9,7 +9,7 @@ Partial Friend Class frmMain
         Dim r, DtSaveMin, FrstRow, LastRow As Integer
         Dim c As Integer
 
-        If NonScrlF Then Exit Sub
+        If NonScrlF Or Dgrid.InitializingFlag Then Exit Sub
 
         '*** データ授受 ***
         If InBoxOnlyF Then

@@ -512,8 +512,8 @@ Partial Friend Module mdlMain
 		With AccInf : .Initialize() : End With 'MyAccInf
 		With HhaInf : .Initialize() : End With 'MyHhaInf
 		With IT : .Initialize() : End With 'MyIT
-		BrkDnDt.Initialize()
-		ShopDt.Initialize()
+		For i As Short = 0 To AllItemDtQ - 1 : BrkDnDt(i).Initialize() : Next
+		For i As Short = 0 To AllItemDtQ - 1 : ShopDt(i).Initialize() : Next
 	End Sub
 
 	Public Sub InitialHha(ByRef Hha As HhaStrct)

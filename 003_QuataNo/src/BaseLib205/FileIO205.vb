@@ -245,7 +245,8 @@ Namespace BaseLib205
         ' パス・ファイル
         ' 実行ファイルのフォルダ + FileName
         Public Function AddAppPath(ByVal FileName As String) As String
-            Return LinkPathFile(AppDomain.CurrentDomain.BaseDirectory, FileName)
+            ' 区切りは OS のもの: Image.FromFile など GDI+ に渡るパスは MONO_IOMAP が効かない
+            Return LinkPathFile(AppDomain.CurrentDomain.BaseDirectory, FileName).Replace("\"c, System.IO.Path.DirectorySeparatorChar)
         End Function
         ' パスとファイル名を区切り1つで結ぶ (FileName 末尾の区切りはそのまま)
         Public Function LinkPathFile(ByVal PathName As String, ByVal FileName As String) As String
