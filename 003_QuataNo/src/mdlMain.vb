@@ -1543,9 +1543,10 @@ Ext_Renamed:
 		' 配置は画面のピクセルで計算して mm に変換する
 		Dim PrFont As System.Drawing.Font = SetNewFont("ＭＳ 明朝", FontSize)
 		Dim g As System.Drawing.Graphics = frmMain.CreateGraphics()
-		Dim FontWidth As Single = g.MeasureString("5555555555", PrFont, PointF.Empty, StringFormat.GenericTypographic).Width / 10
+		' 半角1桁は等幅の明朝で全角(1em)の半分。画面で測ると丸められてプリンターの幅とずれる
+		Dim FontWidth As Single = PrFont.SizeInPoints * g.DpiX / 72 / 2
 		Dim FontHeight As Integer = CInt(PrFont.GetHeight(g))
-		Dim RowH As Integer = FontHeight + 2
+		Dim RowH As Integer = CInt(FontHeight * 1.5)
 		Dim BaseX As Integer = CInt(PrBaseX * FontWidth)
 		Dim BaseY As Integer = PrBaseY * FontHeight
 		Dim TblW As Single = WidthTtl * FontWidth
@@ -1611,7 +1612,7 @@ Ext_Renamed:
 					SetFmFont(FmDv.FldDt(i - 1), PrFont)
 					With FmDv.FldDt(i - 1)
 						.x = PixelToMM_X(x, g)
-						.y = PixelToMM_Y(TblY + r * RowH + 1, g)
+						.y = PixelToMM_Y(TblY + r * RowH + (RowH - FontHeight) / 2, g)
 					End With
 					x = x + (ColW(k - 1) + 1) * FontWidth
 				Next k
