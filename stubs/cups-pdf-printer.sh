@@ -2,15 +2,21 @@
 # Stand-in printer: this machine has no printer, so printouts go to a CUPS PDF queue
 # (Debian's cups + printer-driver-cups-pdf). A printed page lands as a PDF in ~/PDF of
 # the user that runs cupsd's job (see /etc/cups/cups-pdf.conf, "Out").
-# Idempotent: starts cupsd when it is not running and adds the queue "PDF" as the default
-# printer when no printer is there. Run as root (lpadmin).
+# Idempotent: installs cups-pdf-gs.sh as cups-pdf's Ghostscript, starts cupsd when it is not
+# running and adds the queue "PDF" as the default printer when no printer is there.
+# Run as root (lpadmin, /etc/cups).
 set -e
 
 PPD=/usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd
+GSWRAP=/usr/local/lib/cups-pdf-gs
+CONF=/etc/cups/cups-pdf.conf
 
 if ! command -v cupsd >/dev/null 2>&1 || [ ! -f "$PPD" ]; then
     apt-get install -y cups printer-driver-cups-pdf >/dev/null
 fi
+
+install -m 755 "$(dirname "$0")/cups-pdf-gs.sh" "$GSWRAP"
+grep -qx "GhostScript $GSWRAP" "$CONF" || echo "GhostScript $GSWRAP" >> "$CONF"
 
 running() { lpstat -r 2>/dev/null | grep -qx "scheduler is running"; }
 
@@ -24,6 +30,6 @@ if ! running; then
 fi
 
 if ! lpstat -v 2>/dev/null | grep -q .; then
-    lpadmin -p PDF -E -v cups-pdf:/ -P "$PPD"
+    lpadmin -p PDF -E -v cups-pdf:/ -P "$PPD" 2>/dev/null
     lpadmin -d PDF
 fi

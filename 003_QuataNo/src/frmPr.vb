@@ -70,7 +70,8 @@ Friend Class frmPr
                 ' so ShowDialog returns and PrSetDataIn can still read the controls before it
                 ' closes the form.
                 e.Cancel = True     'フォームを閉じない
-                cmdCancel_Click(cmdCancel, New System.EventArgs())  'キャンセルの処理
+                ' Mono raises this also when ShowDialog ends after the OK/cancel Hide; only a visible form is the user's close.
+                If Me.Visible Then cmdCancel_Click(cmdCancel, New System.EventArgs())  'キャンセルの処理
         End Select
     End Sub
 

@@ -79,20 +79,23 @@ Namespace BaseLib205
 
         ' 1フィールドを g へ描く  位置は PD.x + x, PD.y + y (mm)
         ' 罫線・枠: 幅 0 で縦線、高さ 0 で横線、両方あれば枠
+        ' 描画はポイント単位、文字の大きさもワールド単位(=ポイント)で指定する
+        ' (Mono の印刷ではポイント以外の単位で文字の位置が、ポイント指定のフォントで大きさが正しく換算されない)
         Public Function DrvPrintField(ByVal g As Graphics, ByRef PD As DrvPrStrct, ByRef Text As String, ByVal x As Single, ByVal y As Single, ByRef Sts As DspFldStrct) As Short
+            Const Pt As Single = 72 / 25.4!     ' 1mm のポイント数
             Dim OldUnit As GraphicsUnit = g.PageUnit
             Dim px, py, w, h As Single
 
-            g.PageUnit = GraphicsUnit.Millimeter
+            g.PageUnit = GraphicsUnit.Point
             Try
                 With PD
-                    px = .x + x : py = .y + y
+                    px = (.x + x) * Pt : py = (.y + y) * Pt
                     If .FldType = 2 Then
-                        w = .ImgWidth / 10 : h = .ImgHeight / 10
-                        Sts.Width = w : Sts.Height = h
+                        w = .ImgWidth / 10 * Pt : h = .ImgHeight / 10 * Pt
+                        Sts.Width = .ImgWidth / 10 : Sts.Height = .ImgHeight / 10
                         If w > 0 Or h > 0 Then
                             ' 線の太さ 0:0.1mm ～ 3:0.4mm
-                            Using pn As New Pen(Color.Black, (.LineWidth + 1) * 0.1!)
+                            Using pn As New Pen(Color.Black, (.LineWidth + 1) * 0.1! * Pt)
                                 If w > 0 And h > 0 Then
                                     g.DrawRectangle(pn, px, py, w, h)
                                 Else
@@ -104,10 +107,10 @@ Namespace BaseLib205
                         Dim st As FontStyle = FontStyle.Regular
                         If .FontBold Then st = st Or FontStyle.Bold
                         If .FontItalic Then st = st Or FontStyle.Italic
-                        Using ft As New Font(If(.FontName = "", DefaultFontName, .FontName), .FontSize, st, GraphicsUnit.Point, 128)
+                        Using ft As New Font(If(.FontName = "", DefaultFontName, .FontName), .FontSize, st, GraphicsUnit.World, 128)
                             g.DrawString(Text, ft, Brushes.Black, px, py)
                             Dim sz As SizeF = g.MeasureString(Text, ft)
-                            Sts.Width = sz.Width : Sts.Height = sz.Height
+                            Sts.Width = sz.Width / Pt : Sts.Height = sz.Height / Pt
                         End Using
                     Else
                         Sts.Width = 0 : Sts.Height = 0
