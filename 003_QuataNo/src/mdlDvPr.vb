@@ -108,9 +108,14 @@ Namespace BaseLib205
                         If .FontBold Then st = st Or FontStyle.Bold
                         If .FontItalic Then st = st Or FontStyle.Italic
                         Using ft As New Font(If(.FontName = "", DefaultFontName, .FontName), .FontSize, st, GraphicsUnit.World, 128)
-                            g.DrawString(Text, ft, Brushes.Black, px, py)
-                            Dim sz As SizeF = g.MeasureString(Text, ft)
-                            Sts.Width = sz.Width / Pt : Sts.Height = sz.Height / Pt
+                            ' 1文字ずつ等幅(半角は全角の半分)の位置に置く。呼出し側は桁数 x 半角幅で配置する
+                            ' (Mono の印刷は文字送りをポイントに丸めるため、まとめて描くと桁がずれる)
+                            Dim cx As Single = px
+                            For Each c As Char In Text
+                                If c <> " "c And c <> "　"c Then g.DrawString(c, ft, Brushes.Black, cx, py)
+                                cx = cx + LenAsc(c) * .FontSize / 2
+                            Next
+                            Sts.Width = (cx - px) / Pt : Sts.Height = ft.GetHeight(g) / Pt
                         End Using
                     Else
                         Sts.Width = 0 : Sts.Height = 0

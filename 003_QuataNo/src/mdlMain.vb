@@ -1532,9 +1532,8 @@ Ext_Renamed:
 		Dim FontSize As Single
 		Dim MaxLine As Short
 		GetFmNewDt(FmDv)
-		' 文字の大きさは半角の幅が整数ポイントになるもの(Mono の印刷は文字送りをポイントに丸める)
 		If PPsize = 13 Then
-			FmDv.PPx = 182 : FmDv.PPy = 257 : FontSize = 6 : MaxLine = MaxPrLineQB5
+			FmDv.PPx = 182 : FmDv.PPy = 257 : FontSize = 7 : MaxLine = MaxPrLineQB5
 		Else
 			FmDv.PPx = 210 : FmDv.PPy = 297 : FontSize = 8 : MaxLine = MaxPrLineQA4
 		End If
