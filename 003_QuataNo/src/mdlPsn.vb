@@ -320,8 +320,7 @@ RtnPsnInfSlct:
 
         ErFlag = False
         On Error GoTo ErrDelete
-        ChDrive(Left(My.Application.Info.DirectoryPath, 1))
-        ChDir(My.Application.Info.DirectoryPath)
+        ChDir(RootDataPath)
         i = DataFldrClear(BkUpDelPath)
         If i <> 0 Then
             ErFlag = True
