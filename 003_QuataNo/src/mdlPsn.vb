@@ -320,13 +320,12 @@ RtnPsnInfSlct:
 
         ErFlag = False
         On Error GoTo ErrDelete
-        ChDir(RootDataPath)
         i = DataFldrClear(BkUpDelPath)
         If i <> 0 Then
             ErFlag = True
             GoTo ExitDelete
         End If
-        SrcDirName = GetDataPath(DelNm)
+        SrcDirName = BaseLib205.LinkPathFile(RootDataPath, GetDataPath(DelNm))
         i = CopySub("*.*", SrcDirName, BkUpDelPath, 1, "")
         If i <> 0 Then
             ErFlag = True
@@ -336,8 +335,8 @@ RtnPsnInfSlct:
         For j = DelNm To PI.PsnQ - 1
             PI.PsnName(j - 1) = PI.PsnName(j - 1 + 1)
             PI.PsnPw(j - 1) = PI.PsnPw(j - 1 + 1)
-            SrcDirName = GetDataPath(CShort(j))
-            DstDirName = GetDataPath(CShort(j + 1))
+            SrcDirName = BaseLib205.LinkPathFile(RootDataPath, GetDataPath(CShort(j)))
+            DstDirName = BaseLib205.LinkPathFile(RootDataPath, GetDataPath(CShort(j + 1)))
             i = DataFldrClear(SrcDirName)
             If i <> 0 Then
                 ErFlag = True
@@ -351,7 +350,7 @@ RtnPsnInfSlct:
         Next
 
         Call ClearPsnInf(PI.PsnQ, PI)
-        SrcDirName = GetDataPath(PI.PsnQ)
+        SrcDirName = BaseLib205.LinkPathFile(RootDataPath, GetDataPath(PI.PsnQ))
         i = DataFldrClear(SrcDirName, 1)
         If i <> 0 Then
             ErFlag = True
