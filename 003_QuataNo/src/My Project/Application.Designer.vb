@@ -9,6 +9,7 @@ Namespace My
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.QuataNo.frmMain
+            MonoModalFix.Start()
         End Sub
 
     End Class
