@@ -1476,8 +1476,9 @@ ChkLbl:
 			With .tabIni
 				.Left = Fwidth
 				.Top = Dtl.lblMsg.Bottom + Fheigh \ 2
-				.Width = PgWidth + (.Width - .DisplayRectangle.Width)
-				.Height = PgHeight + (.Height - .DisplayRectangle.Height)
+				' 見出しタブと枠の分を加える（ハンドル作成前は DisplayRectangle が見出しを含まない）
+				.Width = PgWidth + 8
+				.Height = PgHeight + IsMax(.ItemSize.Height, Fheigh + 8) + 8
 			End With
 
 			' 登録・中止ボタン
