@@ -24,7 +24,8 @@ Public Class FlatComboTests
             Dim w As Integer = b.Width, h As Integer = b.Height, bw As Integer = SystemInformation.VerticalScrollBarWidth + SystemInformation.Border3DSize.Width - 2
             Assert.Equal({red, red, red, lime, blue},
                          {Px(b, 0, 0), Px(b, w - bw - 1, h \ 2), Px(b, w - 1, h - 1), Px(b, 1, 1), Px(b, w - 3, 2)})
-            Assert.True(Count(b, New Rectangle(w - bw, 1, bw - 1, h - 2), Color.Yellow) > 0, "arrow")
+            ' The arrow's glyph comes from whatever font stands in for Marlett, antialiased: yellowish pixels.
+            Assert.True(Count(b, New Rectangle(w - bw, 1, bw - 1, h - 2), Color.Yellow, 128) > 0, "arrow")
             Assert.True(Count(b, New Rectangle(2, 2, w - bw - 4, h - 4), Color.Magenta) > 0, "text")
             ' With the focus the text area is highlighted.
             c.Focus()
@@ -50,11 +51,12 @@ Public Class FlatComboTests
         Return Color.FromArgb(b.GetPixel(x, y).ToArgb())
     End Function
 
-    Private Shared Function Count(ByVal b As Bitmap, ByVal r As Rectangle, ByVal col As Color) As Integer
+    Private Shared Function Count(ByVal b As Bitmap, ByVal r As Rectangle, ByVal col As Color, Optional ByVal tolerance As Integer = 0) As Integer
         Dim n As Integer = 0
         For y As Integer = r.Top To r.Bottom - 1
             For x As Integer = r.Left To r.Right - 1
-                If b.GetPixel(x, y).ToArgb() = col.ToArgb() Then n += 1
+                Dim p As Color = b.GetPixel(x, y)
+                If Math.Abs(CInt(p.R) - col.R) <= tolerance AndAlso Math.Abs(CInt(p.G) - col.G) <= tolerance AndAlso Math.Abs(CInt(p.B) - col.B) <= tolerance Then n += 1
             Next
         Next
         Return n
