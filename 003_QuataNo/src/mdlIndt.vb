@@ -501,6 +501,165 @@ Module mdlIndt
         DataQ = n
     End Sub
 
+    Public Function ChangeHha(ByVal flag As Short, ByVal year As Short, ByVal month As Short) As Short
+        ' 別のブロックのデータに切替える  flag 1:次 -1:前 0:year/monthを含むブロック
+        ' 戻り 0:正常 0以外:失敗
+        Dim y As Short, m As Short
+        Dim SvY As Short, SvM As Short
+        Dim OldQ As Short
+        Dim n As Integer
+        Dim rtn As Short
+        Dim Grid As DataGrid205.DataGrid205 = frmMain.Dgrid
+
+        ' 変更中のデータを書込む
+        If InDtChngF = True Then
+            GetAllInData(NowDtQ, HHA)
+            If NowDtQ = 0 Then NowDtQ = 1
+            If HhaWrite(HhaInf, NowDtQ, HHA) <> 0 Then Return (-1)
+            InDtChngF = False
+            AccLink.HhaInf(AccNm) = HhaInf
+            If AccLinkOnFlag Then AccLinkPrcs(NowDtQ, HHA)
+        End If
+
+        SvY = HhaInf.NowYear : SvM = HhaInf.NowMonth
+        y = SvY : m = SvM
+        Select Case flag
+            Case 1
+                AddSubMonth(y, m, HhaInf.NowMonthQ)
+            Case -1
+                AddSubMonth(y, m, -HhaInf.NowMonthQ)
+            Case Else
+                ' 今のブロックから月数単位で数えたブロック
+                n = (year * 12 + month) - (y * 12 + m)
+                AddSubMonth(y, m, CShort(Math.Floor(n / HhaInf.NowMonthQ) * HhaInf.NowMonthQ))
+        End Select
+        ' 最終月に届くブロックは最新のブロック
+        Dim ly As Short = y, lm As Short = m
+        AddSubMonth(ly, lm, HhaInf.NowMonthQ - 1)
+        If CmpYrMt(ly, lm, HhaInf.LstYear, HhaInf.LstMonth) >= 0 Then y = 0 : m = 0
+        HhaInf.NowYear = y : HhaInf.NowMonth = m
+
+        OldQ = NowDtQ
+        rtn = HhaRead(HhaInf, NowDtQ, HHA, 0)
+        If rtn <> 0 Then
+            HhaInf.NowYear = SvY : HhaInf.NowMonth = SvM
+            If rtn < 0 Then
+                frmMSG.MsgOK("入出金ﾃﾞｰﾀの読込みに失敗しました。", "入出金データの読込み", frmMain, 0, 0)
+            End If
+            Return (rtn)
+        End If
+        InDtChngF = False
+        AccLink.HhaInf(AccNm) = HhaInf
+
+        ' グリッドを入れ替える
+        ClearInData(NowDtQ + 1, OldQ + DummyDataQ)
+        MX.DataQ = NowDtQ
+        For n = 1 To NowDtQ
+            SetInData(n, HHA(n - 1))
+        Next
+        DspDateSet(HHA(0).year, HHA(0).Month, HHA(0).day, _
+                   HHA(NowDtQ - 1).year, HHA(NowDtQ - 1).Month, HHA(NowDtQ - 1).day)
+        DspDateOn()
+        RegDateOn()
+
+        With Grid
+            ' 次のブロックは先頭、前のブロックは最後、年月指定はその月の行を表示する
+            Select Case flag
+                Case 1
+                    n = 1
+                Case -1
+                    n = IsMax(1, NowDtQ - .DisplayedRowCount(False) + 2)
+                Case Else
+                    For n = 1 To NowDtQ - 1
+                        If CmpYrMt(HHA(n - 1).year, HHA(n - 1).Month, year, month) >= 0 Then Exit For
+                    Next
+            End Select
+            .FirstDisplayedScrollingRowIndex = .GetRowNm(n)
+        End With
+        Return (0)
+    End Function
+
+    Private Sub ClearInData(ByVal nm1 As Short, ByVal nm2 As Short)
+        ' グリッドのデータ行 nm1～nm2 を消す
+        Dim Dg As DataGrid205.DataGrid205 = frmMain.Dgrid
+        With Dg
+            For nm As Integer = nm1 To IsMin(nm2, .DataCount)
+                For col As Short = 1 To 11
+                    .Item(col, .GetRowNm(nm)).Value = ""
+                Next
+            Next
+        End With
+    End Sub
+
+    Public Function InDtRestart(ByRef HhaInf As HhaInfStrct) As Short
+        ' 開始日付の変更  新しい開始日付より前のデータを削除し、初期残高の行を付け直す
+        ' 戻り 0:正常(中止も) 0以外:異常
+        Dim WInf As HhaInfStrct
+        Dim W() As HhaStrct = Nothing
+        Dim WQ As Short
+        Dim dt As String = ""
+        Dim pst As Short
+        Dim BaseMoney As Integer
+        Dim NewY As Short, NewM As Short, NewD As Short
+        Dim lst As New List(Of HhaStrct)
+        Dim w0 As HhaStrct = Nothing
+        Dim i As Integer
+
+        If HhaInf.AllDataQ < 1 Then Return (0)
+
+        ' 全データを読込む
+        WInf = HhaInf
+        WInf.NowYear = HhaInf.FstYear : WInf.NowMonth = HhaInf.FstMonth
+        WInf.NowMonthQ = (HhaInf.LstYear * 12 + HhaInf.LstMonth) - (HhaInf.FstYear * 12 + HhaInf.FstMonth) + 1
+        If HhaRead(WInf, WQ, W, 1) <> 0 Then
+            frmMSG.MsgOK("入出金ﾃﾞｰﾀの読込みに失敗しました。", "入出金データの読込み", frmMain, 0, 0)
+            Return (0)
+        End If
+
+        Beep()
+        pst = frmDIN.DateInYMD("開始する日付を入力してください。", _
+                 Format(HhaInf.FstYear, "0000") & "/" & Format(HhaInf.FstMonth, "00") & "/" & Format(HhaInf.FstDay, "00"), dt)
+        If pst <> 0 Then Return (0)
+        ' dt has the form yyyy/MM/dd.
+        NewY = Val(Microsoft.VisualBasic.Left(dt, 4))
+        NewM = Val(Mid(dt, 6, 2))
+        NewD = Val(Microsoft.VisualBasic.Right(dt, 2))
+
+        ' 初期値は新しい開始日付の前日までの残高
+        BaseMoney = W(0).Blnc
+        For i = 0 To WQ - 1
+            If CmpYrMtDy(W(i).year, W(i).Month, W(i).day, NewY, NewM, NewD) >= 0 Then Exit For
+            BaseMoney = W(i).Blnc
+        Next
+        If MoneyIn("最初の残高を入力してください。", BaseMoney, BaseMoney) <> 0 Then Return (0)
+
+        ' 初期残高の行と開始日付以後のデータ(前の初期残高の行は除く)
+        HhaClr(w0)
+        w0.year = NewY : w0.Month = NewM : w0.day = NewD
+        w0.Item = "初期残高"
+        w0.Blnc = BaseMoney
+        lst.Add(w0)
+        For i = 0 To WQ - 1
+            If i = 0 And W(0).InMoney = 0 And W(0).OutMoney = 0 Then Continue For
+            If CmpYrMtDy(W(i).year, W(i).Month, W(i).day, NewY, NewM, NewD) >= 0 Then lst.Add(W(i))
+        Next
+
+        ' ファイルを作り直す
+        For i = HhaInf.FstYear To HhaInf.LstYear
+            If FileCheck(GetIoFileName(i, HhaInf)) = 0 Then Kill(GetIoFileName(i, HhaInf))
+            dt = HhaInf.InfHead & Format(i, "0000") & HhaInf.InfPrim
+            If FileCheck(dt) = 0 Then Kill(dt)
+        Next
+        HhaInf.AllDataQ = 0
+        W = lst.ToArray()
+        If HhaWrite(HhaInf, W.Length, W) <> 0 Then Return (-1)
+        AccLink.HhaInf(AccNm) = HhaInf
+
+        ' HhaReadInit と同じ状態にする
+        ClearInData(1, NowDtQ + DummyDataQ)
+        Return (HhaReadInit())
+    End Function
+
     Public Function CheckInData(ByRef dt As String, ByVal col As Integer, _
                                 ByVal row As Integer) As Short
         '-1:入力中止 0:次行へ移動　1:同じ入力する。
@@ -1080,6 +1239,353 @@ Module mdlIndt
         dt.AccLink = 0
     End Sub
 
+    Friend Function HhaRead(ByRef HhaInf As HhaInfStrct, ByRef DataQ As Short, ByRef HHA() As HhaStrct, ByVal flag As Short) As Short
+        ' 入出金データの読込み  NowYear/NowMonth(0/0は最新)からNowMonthQヶ月分
+        ' flag 0:メイン画面用(最大数チェック・DataPosF設定) 1:作業用
+        ' 戻り 0:正常 1:読込み最大数オーバー -1:読込み失敗
+        Dim lst As New List(Of HhaStrct)
+        Dim y As Short, m As Short
+        Dim w As HhaStrct = Nothing
+
+        Try
+            GetBlockStart(HhaInf, y, m)
+            HhaInf.NowYear = y : HhaInf.NowMonth = m
+
+            ' 開始月より後のブロックは前のデータ(繰越残高)を1行目にする
+            If CmpYrMt(y, m, HhaInf.FstYear, HhaInf.FstMonth) > 0 Then
+                If HhaPrevRead(HhaInf, y, m, w) Then lst.Add(w)
+            End If
+            For n As Short = 1 To HhaInf.NowMonthQ
+                If CmpYrMt(y, m, HhaInf.LstYear, HhaInf.LstMonth) > 0 Then Exit For
+                HhaMonthRead(HhaInf, y, m, lst)
+                AddSubMonth(y, m, 1)
+            Next
+            If flag = 0 And lst.Count > IT.MaxOnDataQ Then
+                HhaReadOverErr()            ' 読み込み最大数オーバー
+                Return (1)
+            End If
+            DataQ = lst.Count
+        Catch ex As Exception
+            Return (-1)
+        End Try
+
+        If DataQ > 0 Then
+            HHA = lst.ToArray()
+        Else
+            ReDim HHA(0)
+            HhaClr(HHA(0))
+        End If
+        If flag = 0 Then DataPosF = GetDataPos(HhaInf)
+        Return (0)
+    End Function
+
+    Friend Function HhaWrite(ByRef HhaInf As HhaInfStrct, ByVal DataQ As Short, ByRef HHA() As HhaStrct) As Short
+        ' 入出金データの書込み  ブロックの月を書き直し、後の月の残高を再計算する
+        ' 戻り 0:正常 -1:失敗(メッセージ表示済み)
+        Dim sY As Short, sM As Short        ' ブロックの開始
+        Dim eY As Short, eM As Short        ' 書き直す最後の月
+        Dim aY As Short, aM As Short        ' 処理する最初の月
+        Dim zY As Short, zM As Short        ' 処理する最後の月(データの最終月)
+        Dim y As Short, m As Short
+        Dim i As Integer, k As Integer, MonQ As Integer
+        Dim fst As Integer = 0              ' 書込む最初の行
+        Dim bal As Integer
+        Dim w As HhaStrct = Nothing
+        Dim fn As Integer = 0
+
+        If DataQ < 1 Then Return (0)
+        Try
+            If HhaInf.AllDataQ < 1 Then     ' 最初の書込み
+                Array.Clear(HhaInf.IoInf, 0, HhaInf.IoInf.Length)
+                Array.Clear(HhaInf.DataQ, 0, HhaInf.DataQ.Length)
+                HhaInf.FstYear = HHA(0).year : HhaInf.FstMonth = HHA(0).Month : HhaInf.FstDay = HHA(0).day
+                HhaInf.LstYear = HhaInf.FstYear : HhaInf.LstMonth = HhaInf.FstMonth : HhaInf.LstDay = HhaInf.FstDay
+                HhaInf.NowYear = 0 : HhaInf.NowMonth = 0
+            End If
+            GetBlockStart(HhaInf, sY, sM)
+            HhaInf.NowYear = sY : HhaInf.NowMonth = sM
+
+            ' 1行目が前のブロックのデータ(繰越残高)なら書込まない
+            If CmpYrMt(HHA(0).year, HHA(0).Month, sY, sM) < 0 Then fst = 1
+            eY = sY : eM = sM
+            AddSubMonth(eY, eM, HhaInf.NowMonthQ - 1)
+            aY = sY : aM = sM
+            For i = fst To DataQ - 1
+                With HHA(i)
+                    If CmpYrMt(.year, .Month, eY, eM) > 0 Then eY = .year : eM = .Month
+                    If CmpYrMt(.year, .Month, aY, aM) < 0 Then aY = .year : aM = .Month
+                End With
+            Next
+            If aY < HhaInf.FstYear Then Throw New ArgumentException("開始年より前のデータ")
+            zY = eY : zM = eM
+            If CmpYrMt(HhaInf.LstYear, HhaInf.LstMonth, zY, zM) > 0 Then zY = HhaInf.LstYear : zM = HhaInf.LstMonth
+
+            ' 月ごとのデータ  ブロック内は書込みデータ、その他は登録済みデータ
+            MonQ = (zY * 12 + zM) - (aY * 12 + aM) + 1
+            Dim Mon(MonQ - 1) As List(Of HhaStrct)
+            Dim Dirty(MonQ - 1) As Boolean          ' 残高の変わった月
+            y = aY : m = aM
+            For k = 0 To MonQ - 1
+                Mon(k) = New List(Of HhaStrct)
+                If CmpYrMt(y, m, sY, sM) < 0 Or CmpYrMt(y, m, eY, eM) > 0 Then
+                    HhaMonthRead(HhaInf, y, m, Mon(k))
+                End If
+                AddSubMonth(y, m, 1)
+            Next
+            ' 日付順に入れる(同じ日付は元の順)
+            For i = fst To DataQ - 1
+                With HHA(i)
+                    k = (.year * 12 + .Month) - (aY * 12 + aM)
+                    Dim p As Integer = Mon(k).Count
+                    Do While p > 0
+                        If Mon(k)(p - 1).day <= .day Then Exit Do
+                        p = p - 1
+                    Loop
+                    Mon(k).Insert(p, HHA(i))
+                End With
+            Next
+
+            ' 残高の再計算  処理する最初の月の前のデータから
+            Dim BlncF As Boolean = False
+            If fst = 1 And CmpYrMt(aY, aM, sY, sM) = 0 Then
+                bal = HHA(0).Blnc : BlncF = True
+            ElseIf HhaPrevRead(HhaInf, aY, aM, w) Then
+                bal = w.Blnc : BlncF = True
+            End If
+            y = aY : m = aM
+            For k = 0 To MonQ - 1
+                For i = 0 To Mon(k).Count - 1
+                    w = Mon(k)(i)
+                    If BlncF Then                   ' 最初のデータ(初期残高)はそのまま
+                        If w.InMoney > 0 Then
+                            bal = bal + w.InMoney
+                        Else
+                            bal = bal - w.OutMoney
+                        End If
+                        If w.Blnc <> bal Then
+                            w.Blnc = bal
+                            Mon(k)(i) = w
+                            Dirty(k) = True
+                        End If
+                    End If
+                    bal = w.Blnc : BlncF = True
+                Next
+            Next
+
+            ' 年ごとに書込む
+            For y = aY To zY
+                Dim yi As Integer = y - HhaInf.FstYear
+                Dim FileNm As String = GetIoFileName(y, HhaInf)
+                Dim k0 As Integer = (y * 12 + 1) - (aY * 12 + aM)  ' 1月の位置
+                Dim Exist As Boolean = (FileCheck(FileNm) = 0)
+                Dim Full As Boolean = Not Exist
+                Dim Wq As Integer = 0
+                Dim NewMax(11) As Short
+                Dim Keep(11) As List(Of HhaStrct)
+                Dim RecSum(11) As Short
+                Dim n As Integer
+
+                If yi > HhaInf.IoInf.GetUpperBound(0) Then Throw New ArgumentException("登録年数オーバー")
+                If Not Exist Then
+                    For m = 1 To 12
+                        k = k0 + m - 1
+                        If k >= 0 And k < MonQ Then Wq = Wq + Mon(k).Count
+                    Next
+                    If Wq = 0 Then Continue For     ' データもファイルもない年
+                    For m = 1 To 12
+                        HhaInf.IoInf(yi, m - 1).MaxRec = FstMaxRec
+                        HhaInf.IoInf(yi, m - 1).DataQ = 0
+                    Next
+                End If
+                ' 月ごとのデータ  処理しない月は作り直す時だけ読む
+                n = 0
+                For m = 1 To 12
+                    k = k0 + m - 1
+                    If k >= 0 And k < MonQ Then Keep(m - 1) = Mon(k) Else Keep(m - 1) = Nothing
+                    n = n + HhaInf.IoInf(yi, m - 1).MaxRec
+                Next
+                If Exist AndAlso FileLen(FileNm) \ HhaRecLen <> n Then Full = True
+                For m = 1 To 12
+                    NewMax(m - 1) = HhaInf.IoInf(yi, m - 1).MaxRec
+                    If Keep(m - 1) IsNot Nothing AndAlso Keep(m - 1).Count >= NewMax(m - 1) Then Full = True
+                Next
+                If Full Then
+                    For m = 1 To 12
+                        If Keep(m - 1) Is Nothing Then
+                            Keep(m - 1) = New List(Of HhaStrct)
+                            HhaMonthRead(HhaInf, y, m, Keep(m - 1))
+                        End If
+                        ' 一杯になった月は最大数をふやす
+                        If Keep(m - 1).Count >= NewMax(m - 1) Then
+                            NewMax(m - 1) = (Keep(m - 1).Count \ FstMaxRec + 1) * FstMaxRec
+                        End If
+                    Next
+                    For m = 1 To 12
+                        HhaInf.IoInf(yi, m - 1).MaxRec = NewMax(m - 1)
+                    Next
+                    ' ファイルは縮まないので作り直す
+                    If Exist Then Kill(FileNm)
+                End If
+                If HhaWriteFileOpen(HhaInf, y, HhaRecLen, fn) < 0 Then Throw New System.IO.IOException(FileNm)
+
+                n = 0
+                For m = 1 To 12
+                    n = n + HhaInf.IoInf(yi, m - 1).MaxRec
+                    RecSum(m - 1) = n
+                Next
+                For m = 1 To 12
+                    Dim L As List(Of HhaStrct) = Nothing
+                    Dim Whole As Boolean = Full
+                    k = k0 + m - 1
+                    If Full Then
+                        L = Keep(m - 1)
+                    ElseIf k >= 0 And k < MonQ Then
+                        L = Mon(k)
+                        Whole = (CmpYrMt(y, m, eY, eM) <= 0)
+                        If Not Whole And Not Dirty(k) Then L = Nothing   ' 変更なし
+                    End If
+                    If L IsNot Nothing Then
+                        Dim S As Integer = GetStartRecNm(m, RecSum)
+                        For i = 0 To L.Count - 1
+                            HhaBinaryWrite(fn, S + i, L(i))
+                        Next
+                        If Whole Then ClearMonthLatter(S + L.Count, RecSum(m - 1), fn)
+                        HhaInf.IoInf(yi, m - 1).DataQ = L.Count
+                    End If
+                Next
+                FileClose(fn)
+                fn = 0
+                If HhaInfWrite(HhaInf, yi + 1) <> 0 Then Return (-1) ' メッセージ表示済み
+            Next
+
+            HhaInfSet(HhaInf, zY)
+        Catch ex As Exception
+            If fn <> 0 Then FileClose(fn)
+            MsgBox("入出金データの書込みに失敗しました。" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "データ書込みエラー")
+            Return (-1)
+        End Try
+        Return (0)
+    End Function
+
+    Private Sub GetBlockStart(ByRef HhaInf As HhaInfStrct, ByRef y As Short, ByRef m As Short)
+        ' ブロックの開始年月  0/0 は最新のブロック。開始～最終年月の範囲に収める
+        If HhaInf.NowYear = 0 Then
+            y = HhaInf.LstYear : m = HhaInf.LstMonth
+            AddSubMonth(y, m, -(HhaInf.NowMonthQ - 1))
+        Else
+            y = HhaInf.NowYear : m = HhaInf.NowMonth
+        End If
+        If CmpYrMt(y, m, HhaInf.FstYear, HhaInf.FstMonth) < 0 Then
+            y = HhaInf.FstYear : m = HhaInf.FstMonth
+        ElseIf CmpYrMt(y, m, HhaInf.LstYear, HhaInf.LstMonth) > 0 Then
+            y = HhaInf.LstYear : m = HhaInf.LstMonth
+        End If
+    End Sub
+
+    Private Sub HhaMonthRead(ByRef HhaInf As HhaInfStrct, ByVal year As Short, ByVal Month As Short, _
+                             ByVal lst As List(Of HhaStrct))
+        ' 1ヶ月分のデータを lst に追加する  ファイルのない年は0件
+        Dim yi As Integer = year - HhaInf.FstYear
+        Dim FileNm As String
+        Dim RecSum(11) As Short
+        Dim fn As Integer
+        Dim w As HhaStrct = Nothing
+        Dim n As Integer, S As Integer, E As Integer
+
+        If yi < 0 Or yi > HhaInf.IoInf.GetUpperBound(0) Then Exit Sub
+        If HhaInf.IoInf(yi, Month - 1).DataQ < 1 Then Exit Sub
+        FileNm = GetIoFileName(year, HhaInf)
+        If FileCheck(FileNm) <> 0 Then Exit Sub
+        For m As Short = 1 To 12
+            n = n + HhaInf.IoInf(yi, m - 1).MaxRec
+            RecSum(m - 1) = n
+        Next
+        fn = FreeFile()
+        Try
+            n = HhaBinaryOpen(FileNm, fn)
+            S = GetStartRecNm(Month, RecSum)
+            E = IsMin(S + HhaInf.IoInf(yi, Month - 1).DataQ - 1, n)
+            For r As Integer = S To E
+                HhaBinaryRead(fn, r, w)
+                If w.year = DlmtYear Then Exit For
+                If w.year <> DelYear Then lst.Add(w)
+            Next
+        Finally
+            FileClose(fn)
+        End Try
+    End Sub
+
+    Private Function HhaPrevRead(ByRef HhaInf As HhaInfStrct, ByVal year As Short, ByVal Month As Short, _
+                                 ByRef dt As HhaStrct) As Boolean
+        ' year/month より前の最後のデータ  なければ False
+        Dim lst As New List(Of HhaStrct)
+        AddSubMonth(year, Month, -1)
+        Do While CmpYrMt(year, Month, HhaInf.FstYear, HhaInf.FstMonth) >= 0
+            HhaMonthRead(HhaInf, year, Month, lst)
+            If lst.Count > 0 Then
+                dt = lst(lst.Count - 1)
+                Return True
+            End If
+            AddSubMonth(year, Month, -1)
+        Loop
+        Return False
+    End Function
+
+    Private Sub HhaInfSet(ByRef HhaInf As HhaInfStrct, ByVal LstYear As Short)
+        ' 登録数・最初と最後の年月日を月別情報から求め直す。前の空の年のファイルは削除する
+        Dim yq As Integer = IsMax(HhaInf.LstYear, LstYear) - HhaInf.FstYear + 1
+        Dim yi As Integer, m As Short
+        Dim fy As Integer = -1, fm As Short, ly As Integer = -1, lm As Short
+        Dim lst As New List(Of HhaStrct)
+
+        HhaInf.AllDataQ = 0
+        For yi = 0 To yq - 1
+            HhaInf.DataQ(yi) = 0
+            For m = 1 To 12
+                If HhaInf.IoInf(yi, m - 1).DataQ > 0 Then
+                    If fy < 0 Then fy = yi : fm = m
+                    ly = yi : lm = m
+                    HhaInf.DataQ(yi) = HhaInf.DataQ(yi) + HhaInf.IoInf(yi, m - 1).DataQ
+                End If
+            Next
+            HhaInf.AllDataQ = HhaInf.AllDataQ + HhaInf.DataQ(yi)
+        Next
+        If fy < 0 Then Exit Sub
+        If fy > 0 Then              ' 最初の年が空になった
+            For yi = 0 To fy - 1
+                Kill(GetIoFileName(HhaInf.FstYear + yi, HhaInf))
+                Kill(HhaInf.InfHead & Format(HhaInf.FstYear + yi, "0000") & HhaInf.InfPrim)
+            Next
+            For yi = 0 To HhaInf.IoInf.GetUpperBound(0)
+                For m = 1 To 12
+                    If yi + fy <= HhaInf.IoInf.GetUpperBound(0) Then
+                        HhaInf.IoInf(yi, m - 1) = HhaInf.IoInf(yi + fy, m - 1)
+                    Else
+                        HhaInf.IoInf(yi, m - 1) = New IoInfStrct
+                    End If
+                Next
+                If yi + fy <= HhaInf.DataQ.GetUpperBound(0) Then
+                    HhaInf.DataQ(yi) = HhaInf.DataQ(yi + fy)
+                Else
+                    HhaInf.DataQ(yi) = 0
+                End If
+            Next
+            HhaInf.FstYear = HhaInf.FstYear + fy
+            ly = ly - fy
+        End If
+        HhaInf.FstMonth = fm
+        HhaInf.LstYear = HhaInf.FstYear + ly : HhaInf.LstMonth = lm
+        HhaInf.YearQ = ly + 1
+        HhaMonthRead(HhaInf, HhaInf.FstYear, fm, lst)
+        If lst.Count > 0 Then HhaInf.FstDay = lst(0).day
+        lst.Clear()
+        HhaMonthRead(HhaInf, HhaInf.LstYear, lm, lst)
+        If lst.Count > 0 Then HhaInf.LstDay = lst(lst.Count - 1).day
+        If HhaInf.NowYear <> 0 And CmpYrMt(HhaInf.NowYear, HhaInf.NowMonth, HhaInf.FstYear, fm) < 0 Then
+            HhaInf.NowYear = HhaInf.FstYear : HhaInf.NowMonth = fm
+        End If
+    End Sub
+
     Public Sub HhaConv(ByVal file As String, ByVal file2 As String)
 
     End Sub
@@ -1198,6 +1704,23 @@ Module mdlIndt
 
         Return (rtn)
     End Function
+
+    Private Sub HhaInfSub(ByVal Year As Short, ByRef o As Short, ByRef HhaInf As HhaInfStrct)
+        ' 1年分の登録数を集計し、最初と最後のデータのある月を求める
+        Dim yi As Short = Year - HhaInf.FstYear
+        Dim q As Short = 0
+
+        For m As Short = 1 To 12
+            If HhaInf.IoInf(yi, m - 1).DataQ > 0 Then
+                If o = 0 And q = 0 Then HhaInf.FstMonth = m
+                HhaInf.LstYear = Year : HhaInf.LstMonth = m
+                q = q + HhaInf.IoInf(yi, m - 1).DataQ
+            End If
+        Next
+        HhaInf.DataQ(yi) = q
+        HhaInf.AllDataQ = HhaInf.AllDataQ + q
+        If q > 0 Then o = o + 1
+    End Sub
 
     Public Sub CreateHhaInf(ByRef HhaInf As HhaInfStrct)   ' 新規データ作成
 
@@ -1938,22 +2461,6 @@ Module mdlIndt
         HhaInf.DspYear2 = y2 : HhaInf.DspMonth2 = M2 : HhaInf.DspDay2 = d2
 
     End Sub
-
-    'SKELETON
-    Friend Function HhaRead(ByRef HhaInf As HhaInfStrct, ByRef DataQ As Short, ByRef HHA() As HhaStrct, ByVal flag As Short) As Short
-        Return 0
-    End Function
-    Friend Function HhaWrite(ByRef HhaInf As HhaInfStrct, ByVal DataQ As Short, ByRef HHA() As HhaStrct) As Short
-        Return 0
-    End Function
-    Private Sub HhaInfSub(ByVal Year As Short, ByRef o As Short, ByRef HhaInf As HhaInfStrct)
-    End Sub
-    Public Function ChangeHha(ByVal flag As Short, ByVal year As Short, ByVal month As Short) As Short
-        Return 0
-    End Function
-    Public Function InDtRestart(ByRef HhaInf As HhaInfStrct) As Short
-        Return 0
-    End Function
 
     Public Class MyDataGrid : Inherits DataGrid
         Public Sub SetTopRow(ByVal rowNum As Integer)
