@@ -79,20 +79,23 @@ Namespace BaseLib205
 
         ' 1フィールドを g へ描く  位置は PD.x + x, PD.y + y (mm)
         ' 罫線・枠: 幅 0 で縦線、高さ 0 で横線、両方あれば枠
+        ' 描画はポイント単位、文字の大きさもワールド単位(=ポイント)で指定する
+        ' (Mono の印刷ではポイント以外の単位で文字の位置が、ポイント指定のフォントで大きさが正しく換算されない)
         Public Function DrvPrintField(ByVal g As Graphics, ByRef PD As DrvPrStrct, ByRef Text As String, ByVal x As Single, ByVal y As Single, ByRef Sts As DspFldStrct) As Short
+            Const Pt As Single = 72 / 25.4!     ' 1mm のポイント数
             Dim OldUnit As GraphicsUnit = g.PageUnit
             Dim px, py, w, h As Single
 
-            g.PageUnit = GraphicsUnit.Millimeter
+            g.PageUnit = GraphicsUnit.Point
             Try
                 With PD
-                    px = .x + x : py = .y + y
+                    px = (.x + x) * Pt : py = (.y + y) * Pt
                     If .FldType = 2 Then
-                        w = .ImgWidth / 10 : h = .ImgHeight / 10
-                        Sts.Width = w : Sts.Height = h
+                        w = .ImgWidth / 10 * Pt : h = .ImgHeight / 10 * Pt
+                        Sts.Width = .ImgWidth / 10 : Sts.Height = .ImgHeight / 10
                         If w > 0 Or h > 0 Then
                             ' 線の太さ 0:0.1mm ～ 3:0.4mm
-                            Using pn As New Pen(Color.Black, (.LineWidth + 1) * 0.1!)
+                            Using pn As New Pen(Color.Black, (.LineWidth + 1) * 0.1! * Pt)
                                 If w > 0 And h > 0 Then
                                     g.DrawRectangle(pn, px, py, w, h)
                                 Else
@@ -104,10 +107,15 @@ Namespace BaseLib205
                         Dim st As FontStyle = FontStyle.Regular
                         If .FontBold Then st = st Or FontStyle.Bold
                         If .FontItalic Then st = st Or FontStyle.Italic
-                        Using ft As New Font(If(.FontName = "", DefaultFontName, .FontName), .FontSize, st, GraphicsUnit.Point, 128)
-                            g.DrawString(Text, ft, Brushes.Black, px, py)
-                            Dim sz As SizeF = g.MeasureString(Text, ft)
-                            Sts.Width = sz.Width : Sts.Height = sz.Height
+                        Using ft As New Font(If(.FontName = "", DefaultFontName, .FontName), .FontSize, st, GraphicsUnit.World, 128)
+                            ' 1文字ずつ等幅(半角は全角の半分)の位置に置く。呼出し側は桁数 x 半角幅で配置する
+                            ' (Mono の印刷は文字送りをポイントに丸めるため、まとめて描くと桁がずれる)
+                            Dim cx As Single = px
+                            For Each c As Char In Text
+                                If c <> " "c And c <> "　"c Then g.DrawString(c, ft, Brushes.Black, cx, py)
+                                cx = cx + LenAsc(c) * .FontSize / 2
+                            Next
+                            Sts.Width = (cx - px) / Pt : Sts.Height = ft.GetHeight(g) / Pt
                         End Using
                     Else
                         Sts.Width = 0 : Sts.Height = 0
