@@ -106,9 +106,19 @@ Friend Module Job
     Friend Sub Type(text As String)
         Dim fm = QuataNo.My.MyProject.Forms.frmMain
         Dim box As Control = {fm.txtEdit, fm.cboITEM(0), fm.cboITEM(1), fm.cboBrkDn, fm.cboShop}.First(Function(c) c.Visible)
+        If TypeOf box Is ComboBox Then CType(box, ComboBox).SelectedIndex = CType(box, ComboBox).FindStringExact(text)
         box.Text = text
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-            Invoke(box, {New KeyEventArgs(Keys.Enter)})
+        Press(box, Keys.Enter)
+    End Sub
+
+    ''' <summary>Raises c's KeyDown for the key k.</summary>
+    Friend Sub Press(c As Control, k As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New KeyEventArgs(k)})
+    End Sub
+
+    ''' <summary>Raises f's Activated, as a window manager would on showing it (Xvfb has none).</summary>
+    Friend Sub Activated(f As Form)
+        GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
     End Sub
 
     ''' <summary>A step choosing row n of the frmSelect list (0 = 中止).</summary>
@@ -118,6 +128,16 @@ Friend Module Job
                                         f.Dgrid.CurrentCell = f.Dgrid.Item(f.Dgrid.CurrentCell.ColumnIndex, f.Dgrid.GetRowNm(n))
                                         f.cmdOK.PerformClick()
                                     End Sub)
+    End Function
+
+    ''' <summary>A step answering the VB MsgBox (Mono's MessageBoxForm) with r; its text goes to said.</summary>
+    Friend Function Box(r As DialogResult, Optional said As List(Of String) = Nothing) As Func(Of Form, Boolean)
+        Return Function(f)
+                   If f.GetType().Name <> "MessageBoxForm" Then Return False
+                   If said IsNot Nothing Then said.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                   f.DialogResult = r      ' as its button does
+                   Return True
+               End Function
     End Function
 
     ''' <summary>A step answering frmMSG with button i; its text goes to said.</summary>
