@@ -130,6 +130,17 @@ Friend Module Job
                                     End Sub)
     End Function
 
+    ''' <summary>A step filling frmDIN's boxes and pressing OK, or 中止 when given none.</summary>
+    Friend Function Din(ParamArray values As String()) As Func(Of Form, Boolean)
+        Return OnForm(Of frmDIN)(Sub(f)
+                                     If values.Length = 0 Then f.cmdCancelBtn.PerformClick() : Return
+                                     For i = 0 To values.Length - 1
+                                         f.txtDATA(i).Text = values(i)
+                                     Next
+                                     f.cmdOkBtn.PerformClick()
+                                 End Sub)
+    End Function
+
     ''' <summary>A step answering the VB MsgBox (Mono's MessageBoxForm) with r; its text goes to said.</summary>
     Friend Function Box(r As DialogResult, Optional said As List(Of String) = Nothing) As Func(Of Form, Boolean)
         Return Function(f)
