@@ -4,7 +4,7 @@ Namespace BaseLib205
     ' 1ページ分のフィールド(文字・罫線・枠)を mm 単位の位置で pdcPrinter へ印刷する
     Public Module mdlDvPr
         Public pdcPrinter As New Printing.PrintDocument
-        Public PreViewF As Boolean
+        Public PreViewF As Boolean      ' 画面への描画中 (DrvPrintField は渡された Graphics に描く)
         Public MaxFldQ As Integer
 
         ' 印刷フィールド
