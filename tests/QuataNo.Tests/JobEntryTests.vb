@@ -63,6 +63,26 @@ Friend Module Job
         Return New HhaStrct With {.year = y, .Month = m, .day = d, .Item = item, .BrkDn = "", .ShopName = "", .InMoney = inM, .OutMoney = outM, .Blnc = blnc}
     End Function
 
+    ''' <summary>Stores the entries in the account folder dir (HhaWrite) and returns its header read back (GetHhaInf).</summary>
+    Friend Function Store(dir As String, ParamArray rows As HhaStrct()) As HhaInfStrct
+        Dim inf As New HhaInfStrct
+        inf.Initialize()
+        inf.IoHead = dir & "Io" : inf.IoPrim = IoPrim : inf.InfHead = dir & "Inf" : inf.InfPrim = IoPrim
+        Directory.CreateDirectory(dir)
+        Assert.Equal(0S, mdlIndt.HhaWrite(inf, CShort(rows.Length), rows))
+        Assert.Equal(0S, mdlIndt.GetHhaInf(inf))
+        Return inf
+    End Function
+
+    ''' <summary>The entries stored in an account from 2024/1 on (HhaRead).</summary>
+    Friend Function Stored(inf As HhaInfStrct) As HhaStrct()
+        Dim h() As HhaStrct = Nothing, n As Short
+        inf.NowYear = 2024 : inf.NowMonth = 1 : inf.NowMonthQ = 12
+        Assert.Equal(0S, mdlIndt.HhaRead(inf, n, h, 1))
+        ReDim Preserve h(n - 1)
+        Return h
+    End Function
+
     ''' <summary>The main window's entry grid opened on these entries (InDataStart), view at the newest data.</summary>
     Friend Sub Grid(ParamArray rows As HhaStrct())
         Dim fm = QuataNo.My.MyProject.Forms.frmMain
