@@ -459,7 +459,7 @@ Module mdlSub
                 ReDim CopyFileType(UpdateF - 1)
                 CopyFileType(0) = "*.*"
             Case 4
-                FilSpec = "inf"
+                FilSpec = "Inf"
 
                 Dim AcdYy As String = ""
                 BfRetNm = SelCopyFile(Spath, FilSpec, ".usr", AcdYy)
@@ -478,7 +478,7 @@ Module mdlSub
                     UpdateF = 2
                     ReDim CopyFileType(UpdateF - 1)
                     CopyFileType(0) = FilSpec & AcdYy & ".usr"
-                    CopyFileType(1) = "io" & AcdYy & ".usr"
+                    CopyFileType(1) = "Io" & AcdYy & ".usr"
                     DtMsg = DtMsg & "(" & AcdYy & "年)"
                 End If
             Case 5
@@ -649,6 +649,7 @@ Error_Exit1:
 
         DataNm = BaseLib205.CsvRead(PsnFldr, PsnData, "ファイル", 0)
         If DataNm > 0 Then
+            GetName = PsnData(0)
             If PsnName = PsnData(0) Then
                 PsnNameCheck = GetOK
             Else

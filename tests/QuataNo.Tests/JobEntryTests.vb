@@ -12,6 +12,7 @@ Friend Module Job
         ' The VB runtime's file I/O takes the culture's ANSI code page: ja-JP gives Shift_JIS, as under LANG=ja_JP.UTF-8.
         Culture = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ja-JP")
+        AccInf = New AccInfStrct : AccLinkOnFlag = False      ' no accounts
         mdlMain.InitialVarSet()
         mdlIni.InitDefault(IT)
         mdlMain.InitialControlSet(IT)
@@ -159,6 +160,16 @@ Friend Module Job
                                      Next
                                      f.cmdOkBtn.PerformClick()
                                  End Sub)
+    End Function
+
+    ''' <summary>A step choosing the folder path in the folder dialog (Mono's CommonDialog form) and pressing OK.</summary>
+    Friend Function Folder(path As String) As Func(Of Form, Boolean)
+        Return Function(f)
+                   If f.GetType().Name <> "DialogForm" Then Return False
+                   CType(f.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), FolderBrowserDialog).SelectedPath = path
+                   f.DialogResult = DialogResult.OK
+                   Return True
+               End Function
     End Function
 
     ''' <summary>A step answering the VB MsgBox (Mono's MessageBoxForm) with r; its text goes to said.</summary>
