@@ -17,6 +17,7 @@ Friend Module Job
         mdlIni.InitDefault(IT)
         mdlMain.InitialControlSet(IT)
         mdlMain.ITset()
+        QuataNo.My.MonoModalFix.Start()     ' as the program starts it with the main form
         Root = Path.Combine(Path.GetTempPath(), "QuataNoJob" & Guid.NewGuid().ToString("N")) & "\"
         RootDataPath = Root
         DataPath = Root & "Data1\"
@@ -93,7 +94,6 @@ Friend Module Job
             ' Shown without its Load starting the whole session (MainLoop): Load's static flag says it ran.
             GetType(frmMain).GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
                 First(Function(x) x.Name.EndsWith("$LoadF")).SetValue(fm, True)
-            QuataNo.My.MonoModalFix.Start()     ' as the program starts it with the main form
         End If
         fm.Dgrid.CurrentCell = Nothing
         mdlIndt.InDtFormSet(100)

@@ -40,7 +40,26 @@ Namespace My
             Next
             For Each f As Form In Application.OpenForms
                 If Not f.Enabled AndAlso Not held.Contains(f) Then f.Enabled = True
+                If Not Hooked.Contains(f) Then Hooked.Add(f) : AddHandler f.VisibleChanged, AddressOf Form_VisibleChanged
             Next
+        End Sub
+
+        ' 隠れたダイアログが止めたフォームはその場で戻す（呼び出し元がメッセージを処理せずに次の
+        ' ダイアログを ShowDialog すると、タイマーより先に「Enabled でない」例外になるため）
+        Private ReadOnly Hooked As New List(Of Form)
+
+        Private Sub Form_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs)
+            Dim dlg As Form = sender
+            Dim lst As ArrayList = DisabledList.GetValue(dlg)
+            If dlg.Visible OrElse lst Is Nothing Then Exit Sub
+            Dim held As New ArrayList
+            For Each f As Form In Application.OpenForms
+                If f IsNot dlg AndAlso f.Visible AndAlso DisabledList.GetValue(f) IsNot Nothing Then held.AddRange(DisabledList.GetValue(f))
+            Next
+            For Each f As Form In lst.ToArray()
+                If Not held.Contains(f) Then f.Enabled = True
+            Next
+            lst.Clear()
         End Sub
 
     End Module
