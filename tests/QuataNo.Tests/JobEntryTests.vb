@@ -39,7 +39,7 @@ Friend Module Job
         Threading.Thread.CurrentThread.CurrentCulture = Culture
     End Sub
 
-    ''' <summary>Item tables: in items 給料 賞与, out items 食費 住居費 光熱費 (ids in order).</summary>
+    ''' <summary>Item tables: in items 給料 賞与, out items 食費 住居費 光熱費 (ids in order); every breakdown and shop list その他.</summary>
     Private Sub Items()
         For k = 0 To 1
             For i = 0 To 99
