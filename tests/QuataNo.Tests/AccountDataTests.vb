@@ -142,6 +142,8 @@ Public Class AccountDataTests
         Dim fm = QuataNo.My.MyProject.Forms.frmMain
         fm.FormInit(True, False)
         IT.MaxOnDataQ = 100
+        ' The grid's scroll events held off, as ReReadIoData holds them around ChangeHha.
+        fm.NonScrlF = True
         mdlIndt.InDtFormSet(100)
         fm.FormSet(0)
         ReDim AccLink.HhaInf(MaxAccQ)
@@ -149,9 +151,7 @@ Public Class AccountDataTests
         HhaInf = Load()
         FstNowMonthQ = 1
         Assert.Equal(0S, HhaReadInit())
-        ' The grid is filled through ChangeHha's reload of the newest block (InDataStart wants the form on
-        ' screen), with scrolling events held off as ReReadIoData holds them.
-        fm.NonScrlF = True
+        ' The grid is filled through ChangeHha's reload of the newest block (InDataStart wants the form on screen).
         Assert.Equal(0S, ChangeHha(0, HhaInf.LstYear, HhaInf.LstMonth))
         Return fm.Dgrid
     End Function
