@@ -24,7 +24,7 @@ Public Class FlatComboTests
             Dim w As Integer = b.Width, h As Integer = b.Height, bw As Integer = SystemInformation.VerticalScrollBarWidth + SystemInformation.Border3DSize.Width - 2
             Assert.Equal({red, red, red, lime, blue},
                          {Px(b, 0, 0), Px(b, w - bw - 1, h \ 2), Px(b, w - 1, h - 1), Px(b, 1, 1), Px(b, w - 3, 2)})
-            ' The arrow's glyph comes from whatever font stands in for Marlett, antialiased: yellowish pixels.
+            ' The arrow's glyph in Marlett (fonts-wine, linked in by .ci/run), antialiased: yellowish pixels.
             Assert.True(Count(b, New Rectangle(w - bw, 1, bw - 1, h - 2), Color.Yellow, 128) > 0, "arrow")
             Assert.True(Count(b, New Rectangle(2, 2, w - bw - 4, h - 4), Color.Magenta) > 0, "text")
             ' With the focus the text area is highlighted.
