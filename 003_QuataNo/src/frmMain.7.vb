@@ -9,7 +9,8 @@ Partial Friend Class frmMain
         Dim r, DtSaveMin, FrstRow, LastRow As Integer
         Dim c As Integer
 
-        If NonScrlF Or Dgrid.InitializingFlag Then Exit Sub
+        ' Paging is for the vertical bar: Mono also raises Scroll for the horizontal one on resize.
+        If NonScrlF Or Dgrid.InitializingFlag Or e.ScrollOrientation = ScrollOrientation.HorizontalScroll Then Exit Sub
 
         '*** データ授受 ***
         If InBoxOnlyF Then

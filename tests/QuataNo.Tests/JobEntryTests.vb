@@ -323,4 +323,23 @@ Public Class JobEntryTests
             DropRoot()
         End Try
     End Sub
+    <Fact> Public Sub WindowWidenedAndSavedAtExitOpensWiderWithItsEntries()
+        TwoRows()
+        Dim fm = QuataNo.My.MyProject.Forms.frmMain
+        Try
+            ' Widened by the user and saved at exit (SaveFormInfo, INIT file); the next start reads it and sets the form up (MenuLoop(0)).
+            fm.SetBounds(0, 0, 1100, 800)
+            GetType(frmMain).GetMethod("SaveFormInfo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fm, Nothing)
+            Assert.Equal(0S, mdlIni.InitWrite(InitFile, IT))
+            fm.Hide() : fm.SetBounds(0, 0, DftFormWidth, DftFormHeight)
+            Assert.Equal(0S, mdlIni.InitRead(InitFile, IT))
+            mdlIndt.InDtFormSet(IT.MaxOnDataQ)
+            fm.MainFormOn(True)
+            Assert.Equal(0S, mdlIndt.InDataStart(HhaInf))
+            Assert.Equal({1100, 800}, {fm.Width, fm.Height})
+            Assert.Equal({"食費", "1,000", "9,000"}, {Cell(2, Itm), Cell(2, Out), Cell(2, Bal)})
+        Finally
+            DropRoot()
+        End Try
+    End Sub
 End Class
