@@ -553,8 +553,8 @@ Partial Friend Class frmMain
         Grid = Dgrid
 
         ' The first call measures the grid's on-screen origin and stores it in SttLeft and SttTop.
-        ' Later calls rebuild the position from column widths and row height plus that stored
-        ' offset, so the origin must not move between calls.
+        ' Later calls rebuild the position from column widths and the row's shown place plus that
+        ' stored offset, so the origin must not move between calls.
         If SttFlag = 0 Then
 
             NoGridCpFlag = False
@@ -580,8 +580,8 @@ Partial Friend Class frmMain
 
             SttLeft = x - ix
 
-            rc = row - Grid.FirstDisplayedScrollingRowIndex + 1
-            iy = (rc - 1) * Grid.Rows(0).Height + Grid.ColumnHeadersHeight
+            ' The row's place as shown: Mono stores FirstDisplayedScrollingRowIndex without scrolling.
+            iy = Grid.GetCellDisplayRectangle(col, row, False).Y
 
             SttTop = y - iy
 
@@ -601,10 +601,8 @@ Partial Friend Class frmMain
 
             x = x + SttLeft
 
-            ' Example: row 12, first shown row 10, row height 20, header 24, so rc = 3 and y = 2 *
-            ' 20 + 24 = 64 before SttTop. Every row is taken to be as tall as row 0.
-            rc = row - Grid.FirstDisplayedScrollingRowIndex + 1
-            y = (rc - 1) * Grid.Rows(0).Height + Grid.ColumnHeadersHeight
+            ' The row's top as shown, below the headers, before SttTop (see above for Mono).
+            y = Grid.GetCellDisplayRectangle(col, row, False).Y
 
             y = y + SttTop
 

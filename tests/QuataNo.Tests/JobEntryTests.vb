@@ -342,4 +342,31 @@ Public Class JobEntryTests
             DropRoot()
         End Try
     End Sub
+    <Fact> Public Sub EditBoxOpensOverTheRowJumpedTo()
+        NewRoot()
+        Dim fm = QuataNo.My.MyProject.Forms.frmMain
+        Try
+            Dim rows As New List(Of HhaStrct) From {E(2024, 3, 1, "初期残高", 0, 0, 100000)}
+            For m As Short = 3 To 4
+                For d As Short = 1 To 20
+                    rows.Add(E(2024, m, d, "食費", 0, 100, 100000 - 100 * rows.Count))
+                Next
+            Next
+            Grid(rows.ToArray())
+            With HhaInf     ' the loaded range, as HhaReadInit gives it
+                .LstYear = 2024 : .LstMonth = 4 : .LstDay = 20
+                .DspYear1 = 2024 : .DspMonth1 = 3 : .DspDay1 = 1 : .DspYear2 = 2024 : .DspMonth2 = 4 : .DspDay2 = 20
+            End With
+            ' 移動 to 3/5 from the newest rows, then Enter opens the edit box on that row.
+            EditMenu(NowDtQ, Pick(4), Din("2024", "3", "5"))
+            Assert.Equal(fm.Dgrid.GetRowNm(6), fm.Dgrid.CurrentCell.RowIndex)
+            GetType(frmMain).GetField("GridInitFlag", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(fm, True)   ' as MenuLoop sets it
+            GetType(DataGrid205.DataGrid205).GetMethod("ProcessDataGridViewKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fm.Dgrid, {New KeyEventArgs(Keys.Enter)})
+            Dim box As Control = {fm.txtEdit, fm.cboITEM(0), fm.cboITEM(1), fm.cboBrkDn, fm.cboShop}.First(Function(x) x.Visible)
+            Dim c = fm.Dgrid.PointToClient(box.Parent.PointToScreen(New Point(box.Left + 2, box.Top + 5)))
+            Assert.Equal(fm.Dgrid.CurrentCell.RowIndex, fm.Dgrid.HitTest(c.X, c.Y).RowIndex)
+        Finally
+            DropRoot()
+        End Try
+    End Sub
 End Class
