@@ -164,6 +164,11 @@ Partial Friend Class frmMain
 
     End Function
 
+    Private Sub Dgrid_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles Dgrid.CellBeginEdit
+        ' Mono starts the grid's own cell editor on a typed key whatever the edit mode: the edit box takes the keys.
+        e.Cancel = (Dgrid.EditMode = DataGridViewEditMode.EditProgrammatically)
+    End Sub
+
     Private Sub Dgrid_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Dgrid.KeyPress
         Dim KeyAsc As Short
 

@@ -1,0 +1,26 @@
+''' <summary>Keys and the 編集 menu on the main entry grid, as Mono delivers them.</summary>
+Public Class EntryKeyTests
+    Private Shared Function Fm() As frmMain
+        Return QuataNo.My.MyProject.Forms.frmMain
+    End Function
+
+    ''' <summary>Opening balance 10,000 on 2024/4/10, an expense of 1,000 on 4/15; the new line's day box is open.</summary>
+    Private Shared Sub TwoRows()
+        NewRoot()
+        Grid(E(2024, 4, 10, "初期残高", 0, 0, 10000), E(2024, 4, 15, "食費", 0, 1000, 9000))
+    End Sub
+
+    <Fact> Public Sub KeyTypedOnASelectedCellStartsNoCellEditor()
+        TwoRows()
+        Try
+            Dim g = Fm.Dgrid
+            Fm.CellMove(g, g.GetColNm(mdlIndt.OutMoneyNm), g.GetRowNm(2))
+            ' A digit reaching the grid as a window message (Mono starts its own cell editor here).
+            Dim m = Message.Create(g.Handle, &H100, New IntPtr(Keys.D2), IntPtr.Zero)
+            GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {m})
+            Assert.False(g.IsCurrentCellInEditMode)
+        Finally
+            DropRoot()
+        End Try
+    End Sub
+End Class
