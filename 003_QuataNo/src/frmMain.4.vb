@@ -594,13 +594,14 @@ RtnEd:
             Case System.Windows.Forms.Keys.Down
                 ' Down on the last item wraps to the first, and Up on the first wraps to the last.
                 ' Handled is set only at the wrap, so other moves keep the default behaviour.
-                If sender.selectedindex = sender.items.count - 1 Then
+                ' KeyIdx is the item the key found: under Mono the selection has moved already.
+                If KeyIdx = sender.items.count - 1 Then
                     sender.selectedindex = 0
                     e.Handled = True
                 End If
 
             Case System.Windows.Forms.Keys.Up
-                If sender.selectedindex = 0 Then
+                If KeyIdx = 0 Then
                     sender.selectedindex = sender.items.count - 1
                     e.Handled = True
                 End If
@@ -610,6 +611,11 @@ RtnEd:
 
         End Select
 
+    End Sub
+    ' Mono's ComboBox moves the selection in its own KeyDown handler, before ComboKeyDown runs.
+    Private KeyIdx As Integer
+    Private Sub Combo_PreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs) Handles cboITEM_0.PreviewKeyDown, cboITEM_1.PreviewKeyDown, cboBrkDn.PreviewKeyDown, cboShop.PreviewKeyDown
+        KeyIdx = sender.SelectedIndex
     End Sub
     Private Sub cboITEM_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         ' The static flag drops any KeyDown raised while one is still being handled. It is cleared

@@ -23,4 +23,22 @@ Public Class EntryKeyTests
             DropRoot()
         End Try
     End Sub
+
+    <Fact> Public Sub UpAndDownMoveOneItemAndWrap()
+        TwoRows()
+        Try
+            Type("16")
+            Dim box = Fm.cboITEM(1), n = box.Items.Count, got As New List(Of Integer)
+            For Each k In {Keys.Down, Keys.Down, Keys.Down, Keys.Down, Keys.Up, Keys.Up}
+                ' As a key arrives: PreviewKeyDown, then KeyDown.
+                GetType(Control).GetMethod("OnPreviewKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {New PreviewKeyDownEventArgs(k)})
+                Press(box, k)
+                got.Add(box.SelectedIndex)
+            Next
+            Assert.Equal(4, n)      ' (入力なし) 食費 住居費 光熱費
+            Assert.Equal({1, 2, 3, 0, 3, 2}, got)
+        Finally
+            DropRoot()
+        End Try
+    End Sub
 End Class
