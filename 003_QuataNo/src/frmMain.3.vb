@@ -45,7 +45,8 @@ Partial Friend Class frmMain
                 If Gno = 0 Then Gno = mdlIndt.HhaNowSave(1)
                 Beep()
         End Select
-        FocusStat(2)
+        ' Cut, copy and paste leave the focus in the edit box, for the keys and the next paste.
+        If MenuTag > 2030 Then FocusStat(2)
 
     End Sub
 

@@ -41,4 +41,27 @@ Public Class EntryKeyTests
             DropRoot()
         End Try
     End Sub
+
+    <Fact> Public Sub EditMenuCutTextIsPastedInTheNextBox()
+        TwoRows()
+        Try
+            ' As MenuLoop starts the session: the menu, and the grid's keys on.
+            Const Priv = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+            If Fm.Menu Is Nothing Then GetType(frmMain).GetMethod("MenuInit", Priv).Invoke(Fm, Nothing)
+            GetType(frmMain).GetField("GridInitFlag", Priv).SetValue(Fm, True)
+            Dim edit = Fm.Menu.MenuItems(1)
+            Fm.txtEdit.SelectAll()
+            edit.MenuItems(0).PerformClick()        ' 切り取り: the new line's day
+            Assert.Equal("", Fm.txtEdit.Text)
+            Fm.ActiveControl.Text = "16"            ' typed on in the focused box
+            Press(Fm.ActiveControl, Keys.Enter)
+            For Each t In {"食費", "", ""}          ' item, breakdown, shop
+                Type(t)
+            Next
+            edit.MenuItems(2).PerformClick()        ' 貼り付け into the expense's box
+            Assert.Equal({"15", CStr(Fm.Dgrid.GetColNm(mdlIndt.OutMoneyNm))}, {Trim(Fm.txtEdit.Text), CStr(Fm.Dgrid.CurrentCell.ColumnIndex)})
+        Finally
+            DropRoot()
+        End Try
+    End Sub
 End Class
