@@ -122,7 +122,7 @@ Exi_DiaryProc:
                 wDiary.YMD = DateConvWide(.lblDate.Text, 1, True)
 #End Region
                 wDiary.Title = .txtTitle.Text
-                Dim Nt As String = .rtfData.Rtf
+                Dim Nt As String = MonoRtf(.rtfData.Rtf, .rtfData.Text)
                 ' The limit is applied to the RTF markup length, not the visible text. The check
                 ' happens before Diary is assigned, so an over-long note leaves Diary as it was.
                 If Nt.Length > DrNoteLen Then
@@ -163,7 +163,7 @@ Exi_DiaryProc:
 #End Region
             .mclDiary.SetDate(wDispDate)
             .txtTitle.Text = Diary.Title
-            .rtfData.Rtf = Diary.Note
+            .rtfData.Rtf = MonoRtf(Diary.Note)
             ' An entry with no title and no visible note text counts as new. The caret goes to the
             ' title for a new entry, or to the end of the note for an existing one.
             If RTrim(.txtTitle.Text) = "" And RTrim(.rtfData.Text) = "" Then
@@ -182,6 +182,23 @@ Exi_DiaryProc:
         End With
         frmDR = Nothing
     End Sub
+    ''' <summary>
+    ''' Mono's RichTextBox writes a character from U+0080 as \' and its code in 2 to 4 hex digits but reads only 2; it
+    ''' also reads a closing \par as one more line and the record's padding after } as text. Under Mono, 登録 stores
+    ''' the escapes as \uN? (read by Mono and .NET alike), Txt (the box's text) telling their lengths; reading a stored
+    ''' note takes a 4-digit one as one character and drops the closing \par and the padding.
+    ''' </summary>
+    Private Function MonoRtf(ByVal Rtf As String, Optional ByVal Txt As String = Nothing) As String
+        If Type.GetType("Mono.Runtime") Is Nothing Then Return Rtf
+        Dim Wide As New Queue(Of Char)(If(Txt, "").Where(Function(c) AscW(c) > 127))
+        Rtf = Text.RegularExpressions.Regex.Replace(Rtf, "\\\\|\\'[0-9A-F]{2,4}", Function(m)
+                  Dim Hx As String = Mid(m.Value, 3)
+                  If m.Value = "\\" Or (Wide.Count = 0 And Hx.Length < 4) Then Return m.Value
+                  Dim Cd As Integer = If(Wide.Count > 0, AscW(Wide.Dequeue()), CInt("&H" & Hx))
+                  Return "\u" & (Cd - If(Cd > &H7FFF, &H10000, 0)) & "?" & Mid(Hx, Hex(Cd).Length + 1)
+              End Function)
+        Return If(Txt Is Nothing, Text.RegularExpressions.Regex.Replace(Rtf, "(\\par\s*)?}\s*$", "}"), Rtf)
+    End Function
 #Region "Ver1.0.6d2"
     Private Sub DiaryRegDate(ByVal DrDate As String)
         Dim DrCnt As Integer

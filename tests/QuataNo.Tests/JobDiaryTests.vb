@@ -23,31 +23,51 @@ Public Class JobDiaryTests
     <Fact> Public Sub DayIsWrittenReadBackAndDeleted()
         Setup()
         Try
-            ' 2024/3/15: a title and a note, 登録. (The note is kept as the box's RTF; Mono's RichTextBox does not
-            ' read back its own RTF of Japanese text, so the RTF is compared.)
-            Dim rtf As String = ""
+            ' 2024/3/15: a title and a note of Japanese and English on two lines, 登録.
+            Const Note As String = "卵と牛乳" & vbLf & "milk 2本"
             Answer(OnForm(Of frmDiary)(Sub(f)
                                            f.txtTitle.Text = "買い物"
-                                           f.rtfData.Text = "卵と牛乳"
-                                           rtf = f.rtfData.Rtf
+                                           f.rtfData.Text = Note
                                            f.cmdReg.PerformClick()
                                        End Sub))
             Hha_Diary.DiaryPrcs("240315")
             Assert.True(File.Exists(DataPath & "Dr2024.hhv") And File.Exists(DataPath & "DrId2024.hhv"))
-            Hha_Diary.GetDiaryData("20240315")
-            Assert.Equal({"20240315", "買い物", RTrim(rtf)}, {Diary.YMD, RTrim(Diary.Title), RTrim(Diary.Note)})
-            ' 削除, はい: the day before opens, 中止.
-            Dim shown As String = ""
-            Answer(OnForm(Of frmDiary)(Sub(f) f.BeginInvoke(Sub() f.cmdDel.PerformClick())),
+            ' Reopened, the day shows them as written; 削除, はい: the day before opens, 中止.
+            Dim read As String() = Nothing, shown As String = ""
+            Answer(OnForm(Of frmDiary)(Sub(f)
+                                           read = {f.lblDate.Text, RTrim(f.txtTitle.Text), f.rtfData.Text}
+                                           f.BeginInvoke(Sub() f.cmdDel.PerformClick())
+                                       End Sub),
                    Msg(0),
                    OnForm(Of frmDiary)(Sub(f)
                                            shown = f.lblDate.Text
                                            f.cmdCancel.PerformClick()
                                        End Sub))
             Hha_Diary.DiaryPrcs("20240315")
+            Assert.Equal({"2024年03月15日", "買い物", Note}, read)
             Assert.Equal("2024年03月14日", shown)
             Hha_Diary.GetDiaryData("20240315")
             Assert.Equal({"", "0"}, {RTrim(Diary.Title), CStr(DrID.regQ)})
+        Finally
+            DropRoot()
+        End Try
+    End Sub
+
+    <Fact> Public Sub NoteStoredAsTheBoxsOwnRtfReadsBack()
+        Setup()
+        Try
+            ' A note stored as the box's own RTF (as 登録 kept it before), then the day opened.
+            Const Note As String = "卵と牛乳" & vbLf & "milk 2本"
+            Hha_Diary.GetNewDiaryData(Diary, "20240315")
+            Diary.Note = New RichTextBox With {.Text = Note}.Rtf
+            Hha_Diary.PutDiaryData("20240315")
+            Dim read As String = ""
+            Answer(OnForm(Of frmDiary)(Sub(f)
+                                           read = f.rtfData.Text
+                                           f.cmdCancel.PerformClick()
+                                       End Sub))
+            Hha_Diary.DiaryPrcs("20240315")
+            Assert.Equal(Note, read)
         Finally
             DropRoot()
         End Try
@@ -81,7 +101,7 @@ Public Class JobDiaryTests
         Try
             Dim said As New List(Of String)
             Answer(OnForm(Of frmDiary)(Sub(f)
-                                           f.rtfData.Text = New String("家"c, 5400)     ' 6 RTF characters each under Mono
+                                           f.rtfData.Text = New String("家"c, 5400)     ' 8 RTF characters each (\uN?)
                                            f.cmdReg.PerformClick()
                                        End Sub),
                    Box(DialogResult.OK, said),
