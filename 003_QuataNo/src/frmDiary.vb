@@ -217,7 +217,9 @@ Partial Friend Class frmDiary
             .Visible = False
             .Width = 100
             .Height = 100
-            .Font = New Font("ＭＳ ゴシック", 20, FontStyle.Bold)
+            ' Mono sizes a day cell to the font's line spacing and draws no day name or number taller than
+            ' the cell, as every one is in the IPA font "ＭＳ ゴシック" maps to (ascent + descent above spacing).
+            .Font = New Font(If(Type.GetType("Mono.Runtime") Is Nothing, "ＭＳ ゴシック", "DejaVu Sans"), 20, FontStyle.Bold)
             .ShowToday = True
             .ShowTodayCircle = False
             ' When FstYear is 0, the earliest selectable day is the display start date instead of
