@@ -323,6 +323,7 @@ Public Class JobEntryTests
             DropRoot()
         End Try
     End Sub
+
     <Fact> Public Sub WindowWidenedAndSavedAtExitOpensWiderWithItsEntries()
         TwoRows()
         Dim fm = QuataNo.My.MyProject.Forms.frmMain
@@ -342,6 +343,7 @@ Public Class JobEntryTests
             DropRoot()
         End Try
     End Sub
+
     <Fact> Public Sub EditBoxOpensOverTheRowJumpedTo()
         NewRoot()
         Dim fm = QuataNo.My.MyProject.Forms.frmMain
