@@ -679,10 +679,13 @@ Friend Class frmBGT
         With sender
             If e.ColumnIndex <= sender.FixedColCount - 1 Then Exit Sub
             .cellleave205(e)
-            ' The change applied to the total is the typed value minus the stored value, e.g.
-            ' stored 1200 and typed 1500 give +300. Val reads only the leading number, so a blank
-            ' cell counts as 0 and a trailing "+" is ignored.
-            Dim NewBgt As Integer = Val(.CurrentCell.editedformattedvalue) - Val(ConvCurToGen(.CurrentCell.Value, 0))
+            ' The total is summed again from the shown amounts, the cell left as typed: Mono commits
+            ' an edit before CellLeave, and on opening leaves the first amount while it shows "3,000".
+            Dim NewBgt As Integer = Val(ConvCurToGen(.CurrentCell.editedformattedvalue, 0)) - Val(ConvCurToGen(DgridT(1, 0).Value, 0))
+            Dim R As Integer
+            For R = 0 To .RowCount - 1
+                If R <> e.RowIndex Then NewBgt += Val(ConvCurToGen(.Item(e.ColumnIndex, R).Value, 0))
+            Next
             If NewBgt <> 0 Then SetBgtTotal(DgridT, NewBgt)
         End With
     End Sub

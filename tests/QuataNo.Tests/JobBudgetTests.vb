@@ -55,15 +55,43 @@ Public Class JobBudgetTests
                    OnForm(Of frmBGT)(Sub(f) Amount(f, 1, "1000000000")),
                    Box(DialogResult.OK, said),
                    OnForm(Of frmBGT)(Sub(f)
-                                         mdlBGT.SetBgtTotal(f.DgridT, 999999999)    ' set here: Mono commits an edit before CellLeave, which then adds 0
+                                         Amount(f, 1, "999999999")
                                          Amount(f, 2, "1")
                                      End Sub),
                    Box(DialogResult.OK, said),
                    OnForm(Of frmBGT)(Sub(f) f.BeginInvoke(Sub() f.cmdCancel.PerformClick())),
+                   Msg(0),
                    Din())
             Assert.Equal(0S, mdlBGT.BgtRgst(ItemRegQ, ItemId, ItemDt))
             Assert.Equal({"金額を入力してください", "0～999999999の金額を入力してください", "合計額は 0～999999999の範囲になければなりません。"}, said)
             Assert.False(File.Exists(BgtHd & "2025.usr"))      ' cancelled
+        Finally
+            DropRoot()
+        End Try
+    End Sub
+
+    <Fact> Public Sub TotalOnReopenIsTheSumOfTheShownAmounts()
+        NewRoot()
+        Try
+            Grid(E(2024, 4, 1, "初期残高", 0, 0, 10000))
+            ReDim ItemBgt(11, 1, 99)
+            ItemBgt(10, 1, 0) = 3000 : ItemBgt(10, 1, 1) = 500 : ItemBgt(10, 1, 2) = 1000     ' 2025/11: 食費 住居費 光熱費
+            mdlBGT.BgtWrite(2025)
+            Dim totals As New List(Of String)
+            ' 2025/11 reopened, 住居費 cleared, 登録, then 中止 at the month prompt.
+            Answer(Din("2025", "11"),
+                   OnForm(Of frmBGT)(Sub(f)
+                                         Activated(f)
+                                         totals.Add(CStr(f.DgridT(1, 0).Value))
+                                         Amount(f, 2, "")
+                                     End Sub),
+                   OnForm(Of frmBGT)(Sub(f)
+                                         totals.Add(CStr(f.DgridT(1, 0).Value))
+                                         f.BeginInvoke(Sub() f.cmdOK.PerformClick())
+                                     End Sub),
+                   Din())
+            Assert.Equal(0S, mdlBGT.BgtRgst(ItemRegQ, ItemId, ItemDt))
+            Assert.Equal({"4,500", "4,000"}, totals.Select(Function(x) Trim(x)))
         Finally
             DropRoot()
         End Try
