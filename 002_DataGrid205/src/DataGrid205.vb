@@ -528,6 +528,7 @@ Public Class DataGrid205
                     ' ColTitle needs at least ColumnCount entries, fixed columns included.
                     .Columns(i).HeaderText() = ColTitle(i) '列タイトル設定
                 Next
+                .Invalidate()       ' Mono does not repaint a header after HeaderText changes
             End If
             If Not (IsNothing(RowTitle)) Then
                 '行タイトル（行見出し）
