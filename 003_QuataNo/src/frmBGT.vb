@@ -175,6 +175,9 @@ Friend Class frmBGT
         ' that setup causes. It becomes True again only at the end of FormSet.
         If InitializedFlag = False Then FormInit()
         InitializedFlag = False
+        ' Mono moves the current cell to the first cell when the grid first gets its binding context
+        ' and its window: both are made here, before the start cell is set.
+        Dim GridBinding As BindingContext = Dgrid.BindingContext, GridHandle As IntPtr = Dgrid.Handle
         Me.Icon = MainIcon
         SetCtrlFont()
         Dim strWidth As Integer, strHeight As Integer

@@ -78,10 +78,12 @@ Public Class JobBudgetTests
             ItemBgt(10, 1, 0) = 3000 : ItemBgt(10, 1, 1) = 500 : ItemBgt(10, 1, 2) = 1000     ' 2025/11: 食費 住居費 光熱費
             mdlBGT.BgtWrite(2025)
             Dim totals As New List(Of String)
+            QuataNo.My.MyProject.Forms.frmBGT = Nothing     ' opened for the first time, as after the start
             ' 2025/11 reopened, 住居費 cleared, 登録, then 中止 at the month prompt.
             Answer(Din("2025", "11"),
                    OnForm(Of frmBGT)(Sub(f)
                                          Activated(f)
+                                         totals.Add(CStr(f.Dgrid.CurrentCell.ColumnIndex))      ' typing starts in the first amount
                                          totals.Add(CStr(f.DgridT(1, 0).Value))
                                          Amount(f, 2, "")
                                      End Sub),
@@ -91,7 +93,7 @@ Public Class JobBudgetTests
                                      End Sub),
                    Din())
             Assert.Equal(0S, mdlBGT.BgtRgst(ItemRegQ, ItemId, ItemDt))
-            Assert.Equal({"4,500", "4,000"}, totals.Select(Function(x) Trim(x)))
+            Assert.Equal({"1", "4,500", "4,000"}, totals.Select(Function(x) Trim(x)))
         Finally
             DropRoot()
         End Try
