@@ -683,7 +683,7 @@ Friend Class frmBGT
             If e.ColumnIndex <= sender.FixedColCount - 1 Then Exit Sub
             .cellleave205(e)
             ' The total is summed again from the shown amounts, the cell left as typed: Mono commits
-            ' an edit before CellLeave, and on opening leaves the first amount while it shows "3,000".
+            ' an edit before CellLeave, so typed minus stored would be 0 there.
             Dim NewBgt As Integer = Val(ConvCurToGen(.CurrentCell.editedformattedvalue, 0)) - Val(ConvCurToGen(DgridT(1, 0).Value, 0))
             Dim R As Integer
             For R = 0 To .RowCount - 1

@@ -547,7 +547,6 @@ Partial Friend Class frmMain
 
         Dim Grid As DataGrid205.DataGrid205
 
-        Dim rc As Integer
         Dim ix, iy, i As Integer
 
         Grid = Dgrid
