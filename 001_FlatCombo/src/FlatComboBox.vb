@@ -151,6 +151,7 @@ Public Class FlatComboBox
                     'Seeing as we are not in focus then just draw the selected item normally
                     g.DrawString(Me.Text, Me.Font, brText, rtxt, sf)
                 End If
+                sf.Dispose()
             End If
 
             'Draw the arrow character in the center of the button
@@ -159,6 +160,7 @@ Public Class FlatComboBox
             sfButton.LineAlignment = StringAlignment.Center
             ' The glyph drawn depends on fntArrow, so changing that font changes what "6" shows.
             g.DrawString("6", fntArrow, brButtonText, rfButton, sfButton)
+            sfButton.Dispose()
 
             g.Dispose()
         End If
