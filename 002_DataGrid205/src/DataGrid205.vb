@@ -101,7 +101,7 @@ Public Class DataGrid205
     ''' <summary>
     ''' Returns the handler's result, and any non-zero value counts as an error and cancels the
     ''' edit. EditedFormattedValue is the text being typed, before it is committed. In select mode
-    ''' no event is raised and 0 is returned. CurrentCell must not be Nothing.
+    ''' no event is raised and 0 is returned. When CurrentCell is Nothing, 0 is returned.
     ''' </summary>
     Private Function CheckCellValue() As Integer
         Dim CellValue As String         'EditedFormattedValue
@@ -110,6 +110,9 @@ Public Class DataGrid205
 
         '選択モード時は何もしない
         If SelModeF Then
+            Return (0)
+        End If
+        If CurrentCell Is Nothing Then
             Return (0)
         End If
 
@@ -140,6 +143,9 @@ Public Class DataGrid205
         Dim ColIndex As Integer             'ColIndex(横)
         Dim RowIndex As Integer             'RowIndex(縦)
         Dim Res As Integer = 0              'Event KeyCheck仮返り値：０＝正解、非０＝エラー
+        If CurrentCell Is Nothing Then
+            Return (0)
+        End If
         '編集中のセル座標を求める
         ColIndex = CurrentCell.ColumnIndex
         RowIndex = CurrentCell.RowIndex
@@ -234,6 +240,9 @@ Public Class DataGrid205
         Dim RowIndex As Integer         'RowIndex(縦)
 
         If (keyData And Keys.KeyCode) = Keys.Enter Then
+            If CurrentCell Is Nothing Then
+                Return (True)
+            End If
             '編集中のセル座標を求める
             ColIndex = CurrentCell.ColumnIndex
             RowIndex = CurrentCell.RowIndex
