@@ -49,10 +49,14 @@ Module Hha_Diary
         If DrDate.Length = 6 Then DrDate = "20" & DrDate
 #End Region
         Dim frmDR As frmDiary = frmDiary
+        Dim RetryF As Boolean = False
         With frmDR
             Do
-                .FormSet()
-                If DiaryOn(DrDate) < 0 Then frmDR.Close() : frmDR = Nothing : Exit Sub
+                If Not RetryF Then
+                    .FormSet()
+                    If DiaryOn(DrDate) < 0 Then frmDR.Close() : frmDR = Nothing : Exit Sub
+                End If
+                RetryF = False
                 ' ResizeSet runs while the form is shown, and the form is hidden again because
                 ' ShowDialog throws on a form that is already visible.
                 If .WindowState = FormWindowState.Maximized Then
@@ -82,6 +86,8 @@ Module Hha_Diary
                         ' to continue after a failed write, and the dialog then opens again for
                         ' the same date.
                         If DiaryOff() <> -2 Then Exit Do
+                        RetryF = True
+                        DiaryChngF = True
                     Case 1
                         DrDate = Diary.YMD
                         DeleteDiaryData(DrDate)
@@ -287,6 +293,7 @@ Exi_DiaryProc:
                 ' the requested date and not the previous one.
                 GetNewDiaryData(wDiary, DrDate)
                 If DiaryRead(FileName, SrchRec, wDiary) <> 0 Then
+                    RetStat = -1
                     GetNewDiaryData(wDiary, DrDate)
                 End If
             Case Else

@@ -100,14 +100,21 @@ Public Class JobDiaryTests
         Setup()
         Try
             Dim said As New List(Of String)
+            Dim kept As Integer
+            ' The dialog opens again with the note still in it, to be shortened; 中止 then asks, はい.
             Answer(OnForm(Of frmDiary)(Sub(f)
                                            f.rtfData.Text = New String("家"c, 5400)     ' 8 RTF characters each (\uN?)
                                            f.cmdReg.PerformClick()
                                        End Sub),
                    Box(DialogResult.OK, said),
-                   OnForm(Of frmDiary)(Sub(f) f.cmdCancel.PerformClick()))
+                   OnForm(Of frmDiary)(Sub(f)
+                                           kept = f.rtfData.Text.Length
+                                           f.BeginInvoke(Sub() f.cmdCancel.PerformClick())
+                                       End Sub),
+                   Msg(0))
             Hha_Diary.DiaryPrcs("20240315")
             Assert.Equal("日記の内容が最大容量をオーバーしています。 修正してください。", said.Single())
+            Assert.Equal(5400, kept)
             Assert.False(File.Exists(DataPath & "Dr2024.hhv"))
         Finally
             DropRoot()
