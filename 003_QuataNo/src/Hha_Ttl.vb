@@ -1076,7 +1076,7 @@ Module Hha_Ttl
                                     Case Else
                                         .LineWidth = 0
                                 End Select
-                                If ColF = 1 Then .LineWidth = 3 Else .LineWidth = 0
+                                If ColF = 1 Then .LineWidth = 3
                             End With
                         End If
                     Next
@@ -1117,6 +1117,7 @@ Module Hha_Ttl
                 LineRest = DataQ - LineNum
 
             Loop While LineRest > 0
+            Fdraw.Dispose()
             frmTotal.Cursor = System.Windows.Forms.Cursors.Default
             If Not BakF Then
                 Msg = (ColName & "  印刷完了しました。")
