@@ -255,10 +255,11 @@ Friend Class frmBGT
     'ステイタスバーの設定
     Private Sub StatusBarSet()
         Dim Fnt As Font = Font205.FontSp
-        Dim FntI As New Font(Font205.FontMp.Name, Font205.FontMp.Size, FontStyle.Bold) '160311
+        Dim FntI As Font = Nothing '160311
         With Me
             ' The labels are created only once. Later calls only refresh the counts.
             If .stsItemQ.Items.Count < TssItemQ Then
+                FntI = New Font(Font205.FontMp.Name, Font205.FontMp.Size, FontStyle.Bold) '160311
                 Dim I As Integer
                 For I = 0 To TssItemQ - 1
                     TssItemRegQ(I) = New ToolStripStatusLabel
