@@ -216,7 +216,7 @@ Friend Class frmDIN
         Dim W5, H5, ScrnMgn As Integer
         GetWinSize(W5, H5, ScrnMgn)
         Dim W6 As Short = CShort(IsMax(lblMsg.Left + lblMsg.Width, txtDATA(0).Left + txtDATA(0).Width))
-        W6 = IsMax(W6, cmdCancel.Left + cmdCancel.Width)
+        W6 = IsMax(W6, cmdCancelBtn.Left + cmdCancelBtn.Width)
         Me.Width = W6 + LftOstD * 2 + ScrnMgn * 2
 
         ' cmdOK is hidden in both dialogs, so the height comes from cmdOkBtn below.
@@ -403,7 +403,7 @@ Friend Class frmDIN
         ' lblDATA(ColQ - 1) is the last label of the first row and so marks the right edge of the
         ' grid.
         Dim W6 As Short = CShort(IsMax(lblMsg.Left + lblMsg.Width, lblDATA(ColQ - 1).Left + lblDATA(ColQ - 1).Width))
-        W6 = IsMax(W6, cmdCancel.Left + cmdCancel.Width)
+        W6 = IsMax(W6, cmdCancelBtn.Left + cmdCancelBtn.Width)
         Me.Width = W6 + LftOstD + ScrnMgn * 2
 
         Me.Height = CInt(cmdOK.Top + cmdOK.Height + w0 * 1.5)
