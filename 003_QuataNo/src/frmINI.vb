@@ -39,6 +39,7 @@ Friend Class frmINI
         If CheckIniDataAll() Then Exit Sub
         ' ﾍﾙﾌﾟを閉じる
         CloseHhelp()
+        SubHelpOnF = False
         CancelFlag = False
         ' Hiding ends ShowDialog. CancelFlag is already False, so MxRgst returns 0.
         Me.Hide()
@@ -86,6 +87,7 @@ Friend Class frmINI
 			If SubHelpOnF = True Then
 				e.Handled = True
 				CloseHhelp()
+				SubHelpOnF = False
 			End If
 			Exit Sub
 		End If
