@@ -278,7 +278,7 @@ Friend Class frmMSG
 		End If
 		
 		MSGWork = msg
-		' Laid out once, before the loop. Only the first showing uses this setup.
+		' Laid out before the loop, and again after each rejected entry.
 		Call Msg205set(SelQ, Sel, MSGWork, ttl, Frm, x, y, 2, optMsg, OptVal)
 		txtData.Text = txt
 		Do 
@@ -307,6 +307,7 @@ Friend Class frmMSG
 				Exit Do
 			End If
 			MSGWork = msg & " （入力エラー）"
+			Call Msg205set(SelQ, Sel, MSGWork, ttl, Frm, x, y, 2, optMsg, optSET.Checked)
 			Beep()
 			System.Windows.Forms.Application.DoEvents()
 		Loop 
@@ -656,6 +657,11 @@ LoopOut:
             '
             ' ボタンインスタンス作成
             '
+            If Not IsNothing(Me.cmdSelect) Then
+                For Each OldCmd As System.Windows.Forms.Button In Me.cmdSelect
+                    If Not IsNothing(OldCmd) Then OldCmd.Dispose()
+                Next
+            End If
             ReDim Me.cmdSelect(SelQ - 1)
             For Cnt = 1 To SelQ
                 Me.cmdSelect(Cnt - 1) = New System.Windows.Forms.Button
