@@ -138,8 +138,13 @@ Partial Friend Class frmMain
             picMENU.Visible = True
             ' Clear drops buttons from any earlier FormInit call. AddRange then adds the new set
             ' in array order.
+            Dim oldCtl(picMENU.Controls.Count - 1) As System.Windows.Forms.Control
+            picMENU.Controls.CopyTo(oldCtl, 0)
             picMENU.Controls.Clear()
             picMENU.Controls.AddRange(cmdMenu)
+            For Each oc As System.Windows.Forms.Control In oldCtl
+                If Array.IndexOf(cmdMenu, oc) < 0 Then oc.Dispose()
+            Next
 
             ReDim cmdTool(1)
             For i2 = 0 To 1
@@ -448,7 +453,9 @@ Partial Friend Class frmMain
                 BackgroundImageLayout = ImageLayout.Tile
                 Dim img As System.Drawing.Image
                 img = System.Drawing.Image.FromFile(bgf)
+                Dim oldImg As System.Drawing.Image = BackgroundImage
                 BackgroundImage = img
+                If oldImg IsNot Nothing Then oldImg.Dispose()
 
 
             End If
