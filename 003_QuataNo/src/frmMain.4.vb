@@ -897,6 +897,7 @@ RtnReWrite:
             m = .Item(GridColumn + 1, row).Value
             d = .Item(GridColumn + 2, row).Value
         End With
+        ret = y * 10000 + m * 100 + d
         Return (ret)
     End Function
 

@@ -300,6 +300,21 @@ Public Class JobEntryTests
         End Try
     End Sub
 
+    <Fact> Public Sub DayMovedPastTheRowBelowIsSortedOnYes()
+        NewRoot()
+        Try
+            Grid(E(2024, 4, 10, "初期残高", 0, 0, 10000), E(2024, 4, 15, "食費", 0, 100), E(2024, 4, 20, "住居費", 0, 200))
+            Dim fm = QuataNo.My.MyProject.Forms.frmMain
+            fm.Dgrid.Item(fm.Dgrid.GetColNm(D), fm.Dgrid.GetRowNm(2)).Value = "25"
+            fm.CellMove(fm.Dgrid, fm.Dgrid.GetColNm(D), fm.Dgrid.GetRowNm(2))
+            Answer(Msg(0))      ' 並び替えます, はい
+            Assert.Equal(0S, fm.InDataRegEnd(1))
+            Assert.Equal({"住居費", "食費"}, {Cell(2, Itm), Cell(3, Itm)})
+        Finally
+            DropRoot()
+        End Try
+    End Sub
+
     <Fact> Public Sub DeleteAsksThenRecomputesTheBalances()
         NewRoot()
         Try
