@@ -382,7 +382,7 @@ Partial Friend Class frmMain
                 HtChk = False
             End If
 
-            If HtChk And IT.TbLearnF <> 0 And box.SelectedIndex >= 0 Then
+            If HtChk And IT.TbLearnF <> 0 Then
 
                 ' A nonempty TmpStr means TblNo was set by the lookup above, so it is reused.
                 If TmpStr = "" Then
@@ -390,7 +390,7 @@ Partial Friend Class frmMain
                 End If
 
                 If TblNo >= 0 Then
-                    Call TblLearn(TblNo, nm, box.Items(box.SelectedIndex))
+                    Call TblLearn(TblNo, nm, dt)
                 End If
             End If
 
@@ -577,7 +577,7 @@ Partial Friend Class frmMain
                 ix = ix + Grid.Columns(i).Width
             Next
 
-            SttLeft = x - ix
+            SttLeft = x - ix + Grid.HorizontalScrollingOffset
 
             ' The row's place as shown: Mono stores FirstDisplayedScrollingRowIndex without scrolling.
             iy = Grid.GetCellDisplayRectangle(col, row, False).Y
@@ -619,6 +619,7 @@ Partial Friend Class frmMain
         Dim rx, ry, fx, fy As Integer
         Dim va As Object
         Dim brc As Integer
+        Dim PrevTop As Integer
 
         Dim Grid2 As DataGrid205.DataGrid205
 
@@ -663,10 +664,13 @@ Label:
 
                     NonScrlF = True
                     ' 一行上にスクロールする
-                    Grid2.FirstDisplayedScrollingRowIndex = Grid2.FirstDisplayedScrollingRowIndex + 1
+                    PrevTop = Grid2.FirstDisplayedScrollingRowIndex
+                    Grid2.FirstDisplayedScrollingRowIndex = PrevTop + 1
                     NonScrlF = False
 
-                    GoTo Label
+                    If Grid2.FirstDisplayedScrollingRowIndex <> PrevTop Then
+                        GoTo Label
+                    End If
                 End If
             End If
 
