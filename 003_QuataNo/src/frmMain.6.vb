@@ -885,7 +885,7 @@ Partial Friend Class frmMain
 
         ' A click on a fixed column moves the cursor to the next column to the right in the same
         ' row.
-        If e.ColumnIndex <= sender.FixedColCount - 1 Then
+        If e.RowIndex >= 0 AndAlso e.ColumnIndex <= sender.FixedColCount - 1 Then
             sender.CurrentCell = sender.Item(e.ColumnIndex + 1, e.RowIndex)
         End If
 

@@ -315,6 +315,18 @@ Public Class JobEntryTests
         End Try
     End Sub
 
+    <Fact> Public Sub ClickOnTheFixedColumnsHeaderIsNoCellClick()
+        TwoRows()
+        Try
+            Dim fm = QuataNo.My.MyProject.Forms.frmMain
+            GetType(frmMain).GetMethod("Dgrid_CellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                Invoke(fm, {fm.Dgrid, New DataGridViewCellEventArgs(0, -1)})
+            Assert.False(fm.txtEdit.Visible)
+        Finally
+            DropRoot()
+        End Try
+    End Sub
+
     <Fact> Public Sub DeleteAsksThenRecomputesTheBalances()
         NewRoot()
         Try
