@@ -693,6 +693,7 @@ Friend Class frmPsn
         If e.Alt And KeyCode = Keys.F4 AndAlso SubHelpOnF Then 'Alt+F4     'Hhelp表示中の時は,このｷｰは無効
             e.Handled = True
             Call CloseHhelp()
+            SubHelpOnF = False
             Exit Sub
         End If
         Select Case KeyCode
@@ -710,7 +711,11 @@ Friend Class frmPsn
                 cmdAdd.PerformClick()
                 e.Handled = True
             Case Keys.F4
-                cmdDel.PerformClick()
+                If e.Alt Then
+                    cmdCancel.PerformClick()
+                Else
+                    cmdDel.PerformClick()
+                End If
                 e.Handled = True
             Case Keys.Delete
                 ' Ctrl+Delete acts only in mode 2. It closes the form with 10, which no button

@@ -46,4 +46,21 @@ Public Class UserDeleteTests
             Directory.Delete(root, True)
         End Try
     End Sub
+
+    <Fact> Public Sub AltF4OnTheUserListCancelsAndDeletesNothing()
+        mdlMain.InitialVarSet()
+        mdlMain.InitialFontSet(0)
+        PsnInf = New mdlPsn.PsnInfStrct
+        PsnInf.Initialize()
+        PsnInf.PsnQ = 2
+        Dim f As New frmPsn
+        Try
+            f.SetPsnForm(1)
+            f.Show()
+            GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.Alt Or Keys.F4)})
+            Assert.Equal(-1S, PsnWorkNm)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
 End Class
