@@ -498,7 +498,7 @@ Friend Class frmTBL
         Dim border3DsideRegNm As Border3DSide
 
         fntReg = Font205.FontSp
-        fntRegNm = New Font(Font205.FontMp.Name, Font205.FontMp.Size, FontStyle.Bold)
+        If stsItemQ.Items.Count < TssItemQ Then fntRegNm = New Font(Font205.FontMp.Name, Font205.FontMp.Size, FontStyle.Bold)
 
         border3DstyleReg = Border3DStyle.Adjust
         border3DstyleRegNm = Border3DStyle.Flat
