@@ -755,7 +755,7 @@ Friend Class frmTblMx
 
         '   Body
         myFont = Font205.FontSp
-        msgFont = New Font(Font205.FontMp.Name, Font205.FontMp.Size, Drawing.FontStyle.Bold)
+        If Me.stsItemQ.Items.Count < TssItemQ Then msgFont = New Font(Font205.FontMp.Name, Font205.FontMp.Size, Drawing.FontStyle.Bold)
 
         myColor = System.Drawing.ColorTranslator.FromOle(Color205.SbrBack)
         myr = System.Drawing.ColorTranslator.FromOle(Color205.ButtonFore)
