@@ -389,7 +389,7 @@ Friend Class frmTotal
     Private Sub StatusBarSet()
         Dim stsiX As Integer
         Dim wF1 As Font = Font205.FontSp
-        Dim wF2 As New Font(Font205.FontMp.Name, Font205.FontMp.Size, FontStyle.Bold)
+        Dim wF2 As Font
         Dim wBack As Color
         Dim wFor2, wFor1 As Color
         Dim wB3D, wB3Ds As Border3DStyle
@@ -405,6 +405,7 @@ Friend Class frmTotal
         With Me
             ' Labels are built and added only once, so later FormSet calls do not add duplicates.
             If .stsDate.Items.Count < TssDateQ Then
+                wF2 = New Font(Font205.FontMp.Name, Font205.FontMp.Size, FontStyle.Bold)
                 Dim tss As ToolStripStatusLabel
 
                 For stsiX = 0 To TssDateQ - 1
