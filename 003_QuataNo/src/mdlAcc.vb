@@ -41,6 +41,9 @@ Module mdlAcc
                 AI.AccQ = NewQ
                 If AI.AccQ = 0 Then
                     '全て削除した場合
+                    For i = 1 To 20
+                        Call DelAccFldr(AccIdNm(i - 1))
+                    Next
                     Call CreateAccInf(AI)
                 Else
                     ' LastNm is a 1-based display position. It is clamped to the new count and

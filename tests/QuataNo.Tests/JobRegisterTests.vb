@@ -61,6 +61,26 @@ Public Class JobRegisterTests
         End Try
     End Sub
 
+    <Fact> Public Sub DeletingEveryAccountRemovesTheirFolders()
+        NewRoot()
+        Try
+            With AccInf
+                .AccQ = 1 : .LastNm = 1
+                For i = 0 To 19
+                    .AccId(i) = CShort(i + 1) : .AccName(i) = If(i = 0, "銀行A", "")
+                Next
+            End With
+            Directory.CreateDirectory(DataPath & "Acc1")
+            ' 削除 銀行A, confirmed: the last one gone, the dialog closes as on 登録; a new account 1 starts empty.
+            Answer(Acc(1, Sub(a) a.lstAcc.SelectedIndex = 0, 2), Box(DialogResult.Yes))
+            mdlAcc.AccRgst(AccFile, AccInf)
+            Assert.Equal(0S, AccInf.AccQ)
+            Assert.False(Directory.Exists(DataPath & "Acc1"))
+        Finally
+            DropRoot()
+        End Try
+    End Sub
+
     ''' <summary>A step filling frmPsn's name and password and pressing 登録.</summary>
     Private Shared Function Psn(name As String, pw As String) As Func(Of Form, Boolean)
         Return OnForm(Of frmPsn)(Sub(f)
