@@ -517,15 +517,19 @@ ProcEnd:
                     FileOpen(fno, fname, OpenMode.Input)
                     For i = 1 To 12  'ファイルから予算データを読み出し
                         For k = 0 To ItemDtQ(0) - 1
-                            Input(fno, bgtcurzako)
-                            If i = 12 Then
-                                bgtzako(0, k) = bgtcurzako
+                            If EOF(fno) = False Then
+                                Input(fno, bgtcurzako)
+                                If i = 12 Then
+                                    bgtzako(0, k) = bgtcurzako
+                                End If
                             End If
                         Next k
                         For k = 0 To ItemDtQ(1) - 1
-                            Input(fno, bgtcurzako)
-                            If i = 12 Then
-                                bgtzako(1, k) = bgtcurzako
+                            If EOF(fno) = False Then
+                                Input(fno, bgtcurzako)
+                                If i = 12 Then
+                                    bgtzako(1, k) = bgtcurzako
+                                End If
                             End If
                         Next k
                     Next i
@@ -571,7 +575,7 @@ ProcEnd:
                 BgtRead = -1
                 Exit Function
             End If
-            BgtRead = 0
+            Return BgtRead(year)
         End Try
     End Function
 
@@ -610,6 +614,7 @@ ProcEnd:
             End If
             BgtReadOld = 0
         Catch ex As Exception
+            FileClose(fno)
             Return -1
         End Try
     End Function

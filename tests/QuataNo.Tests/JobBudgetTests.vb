@@ -122,6 +122,7 @@ Public Class JobBudgetTests
         NewRoot()
         Try
             ReDim ItemBgt(11, 1, 99)
+            ItemBgt(11, 1, 5) = 700
             mdlBGT.BgtWrite(2024)
             File.Copy(BgtHd & "2024.usr", BkUpAccPath & "Bgt2024.usr")
             File.WriteAllText(BgtHd & "2024.usr", "x,y" & vbCrLf)
@@ -131,6 +132,7 @@ Public Class JobBudgetTests
             Assert.StartsWith("予算データが異常です。前回登録時のデータに戻します。", said(0))
             Assert.Equal(0S, mdlBGT.BgtRead(2025))      ' はい: the backup is copied back
             Assert.Equal(File.ReadAllBytes(BkUpAccPath & "Bgt2024.usr"), File.ReadAllBytes(BgtHd & "2024.usr"))
+            Assert.Equal(700, ItemBgt(0, 1, 5))     ' and read: 2025 starts from its December
         Finally
             DropRoot()
         End Try
