@@ -756,14 +756,14 @@ Module mdlIndt
         Dim strM As String
         Dim strD As String
 
-        If RowNm > IT.MaxOnDataQ Then         ' 最大ロック数内部格納数を越える場合
-            Check1 = OverErr           ' 読み込み最大数オーバー
-            Exit Function                    ' 終了関数
-        End If
-
         With Grid
             ColNm = .GetDataX(col)
             RowNm = .GetDataY(row)
+
+            If RowNm > IT.MaxOnDataQ Then         ' 最大ロック数内部格納数を越える場合
+                Check1 = OverErr           ' 読み込み最大数オーバー
+                Exit Function                    ' 終了関数
+            End If
 
             Select Case ColNm
                 Case YearNm, MonthNm, DayNm, InMoneyNm, OutMoneyNm, BlncNm
@@ -856,7 +856,7 @@ Module mdlIndt
                             strD = CStr(.Item(col + 1, row).Value)      ' 日付日をみる。
                             ' This runs only once the day cell holds a value, so a row still being
                             ' filled in does not trigger a sort.
-                            If CInt(strD) > 0 Then
+                            If Val(strD) > 0 Then
                                 strY = CStr(.Item(col - 1, row).Value)
                                 strM = CStr(.Item(col, row).Value)
                                 dtn = (Val(strY) + 2000) * 10000 + Val(strM) * 100 + CDbl(strD)
@@ -1963,13 +1963,14 @@ Module mdlIndt
             ColN7 = .GetColNm(7)
             ColN8 = .GetColNm(8)
             ColM2 = .GetColNm(9)
+            If row < 1 Then row = 1
             Blnk = Val(CnvInData(9, CStr(.Item(ColM2, row - 1).Value), 1))
 
             RowNm = .GetDataY(row)
-            ' The starting balance is taken from the grid row above, so row must not be the first
-            ' grid row. Each row adds its income if that is above 0 and otherwise subtracts its
-            ' expense. For example, 10,000 followed by an expense of 1,200 gives 8,800. If a row
-            ' has both, its expense is ignored.
+            ' The starting balance is taken from the grid row above. When the first grid row is
+            ' given, its own balance is kept as the starting point. Each row adds its income if
+            ' that is above 0 and otherwise subtracts its expense. For example, 10,000 followed by
+            ' an expense of 1,200 gives 8,800. If a row has both, its expense is ignored.
             Do While RowNm <= NowDtQ                  ' 
                 ColM1 = Val(CnvInData(7, CStr(.Item(ColN7, row).Value), 1))
                 If ColM1 > 0 Then         ' 入金
@@ -2276,6 +2277,7 @@ Module mdlIndt
 
             Call GetAllInData(NowDtQ, HHA)
 
+            If NowDtQ = 0 Then NowDtQ = 1
             sry = HhaWrite(HhaInf, NowDtQ, HHA)
             If sry <> 0 Then
                 Return (-1)

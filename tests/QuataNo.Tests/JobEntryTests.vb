@@ -315,6 +315,19 @@ Public Class JobEntryTests
         End Try
     End Sub
 
+    <Fact> Public Sub SavingWithOnlyTheOpeningBalanceKeepsIt()
+        NewRoot()
+        Try
+            HhaInf = Store(DataAccPath, E(2024, 4, 1, "初期残高", 0, 0, 10000))
+            Grid(E(2024, 4, 1, "初期残高", 0, 0, 12000))
+            InDtChngF = True        ' as after 初期残高 変更
+            Assert.Equal(0S, mdlIndt.HhaNowSave(0))
+            Assert.Equal(12000, Stored(HhaInf).Single().Blnc)
+        Finally
+            DropRoot()
+        End Try
+    End Sub
+
     <Fact> Public Sub ClickOnTheFixedColumnsHeaderIsNoCellClick()
         TwoRows()
         Try

@@ -50,6 +50,7 @@ Public Class UserCheckTests
     <Fact> Public Sub TrialRefusesDay21AndTakesDay20()
         mdlMain.InitialVarSet()
         mdlMain.InitialControlSet(mdlMain.IT)
+        mdlMain.IT.MaxOnDataQ = 100
         Dim fm = QuataNo.My.MyProject.Forms.frmMain
         fm.FormInit(True, False)
         mdlIndt.InDtFormSet(100)
