@@ -1905,7 +1905,7 @@ Ext_Renamed:
 					' in the table.
 					f.cboITEM(io).Items.Add(nam)
 					f.lstITEM(io).Items.Add(nam)
-					ret = 1
+					If ret = 0 Then ret = 1
 				End If
 			End If
 		Next io
@@ -2012,15 +2012,15 @@ Ext_Renamed:
 			RegQ = BrkDnDt(nm - 1).RegQ
 			RegQ = RegQ + 1
 			BrkDnDt(nm - 1).RegQ = RegQ
-			' Breakdown and shop names go to position RegQ - 1 of nam directly, not through the ID
-			' array.
-			BrkDnDt(nm - 1).nam(RegQ - 1) = dt
+			' Breakdown and shop names go to the slot named by the ID at position RegQ - 1, as
+			' with items.
+			BrkDnDt(nm - 1).nam(BrkDnDt(nm - 1).ID(RegQ - 1) - 1) = dt
 			kick = BrkDnWrite(TbBrkDnFile, nm, BrkDnDt)
 		Else
 			RegQ = ShopDt(nm - 1).RegQ
 			RegQ = RegQ + 1
 			ShopDt(nm - 1).RegQ = RegQ
-			ShopDt(nm - 1).nam(RegQ - 1) = dt
+			ShopDt(nm - 1).nam(ShopDt(nm - 1).ID(RegQ - 1) - 1) = dt
 			kick = ShopWrite(TbShopFile, nm, ShopDt)
 		End If
 

@@ -88,6 +88,9 @@ Public Class JobTableTests
             bd.SelectedIndex = 1
             mdlMain.ListDel(bd, "1", "1", nm)
             Assert.Equal({"1", "弁当"}, {CStr(BrkDnDt(100).RegQ), RTrim(BrkDnDt(100).nam(BrkDnDt(100).ID(0) - 1))})
+            ' A breakdown typed in the grid (TblAdd) takes the freed slot, not 弁当's.
+            mdlMain.TblAdd(1, 101, "定食")
+            Assert.Equal({"弁当", "定食"}, {RTrim(BrkDnDt(100).nam(BrkDnDt(100).ID(0) - 1)), RTrim(BrkDnDt(100).nam(BrkDnDt(100).ID(1) - 1))})
 
             ' The item file keeps the order (402 lines); a file of another length or none is refused.
             Assert.Equal(0S, mdlTbl.MxItemWrite(TbItemFile, ItemRegQ, ItemId, ItemDt))
