@@ -155,6 +155,7 @@ Module mdlSub
         Try
             FSO.CopyFile(Spath & Fnam, Dpath, False)
         Catch ex As Exception
+            CopySubNew = -1
             Stop
         End Try
 
@@ -584,6 +585,7 @@ Module mdlSub
                 BfRetNm = CopySub(CopyFileType(I - 1), Spath, CpPath2, LpEnd, "")
                 If BfRetNm <> 0 Then
                     MsgFldr = "データコピー中のエラー"
+                    frmMSG.MsgOff()
                     GoTo Error_Exit1
                 End If
             Next
@@ -847,6 +849,7 @@ Error_Exit1:
         ' Old bands 1-20 map to new slots 0-19 and old bands 21-70 map to new slots 100-149 (for
         ' example, I_B 21 gives 20+80=100 and I_B 70 gives 149). New slots 20-99 and 150-199 keep
         ' the values from GetNewBrkDn.
+        If CpRet = 0 Then
         For I_B As Short = 1 To 70
             Dim I_Work As Short
             If I_B <= 20 Then
@@ -860,6 +863,7 @@ Error_Exit1:
                 BrkDnAll(I_B - 1 + I_Work).nam(I_Dt - 1) = BrkDnAllOld(I_B - 1).nam(I_Dt - 1)
             Next
         Next
+        End If
         CpRet = BrkDnAllWrite(ITAL_BRKDN_Conv, BrkDnAll)
         If CpRet <> 0 Then
             MsgJob = "テーブルデータの変換"
@@ -1318,8 +1322,9 @@ Error_Exit1:
         Dim ReturnF As Boolean
 
         If PI.PsnQ < 2 Then
+            PsnInfForm.Dispose()
             PwErr = False
-            PsnPw = BaseLib205.RtrimNull(PI.PsnPw(1))
+            PsnPw = BaseLib205.RtrimNull(PI.PsnPw(0))
             If PsnPw <> "" Then
                 If frmMSG.PsWdIn2X(PsnPw, 10) <> 0 Then
                     PsnInfSlctImport = -1
@@ -1378,6 +1383,7 @@ Error_Exit1:
         End With
 
         PsnInfForm.Close()
+        PsnInfForm.Dispose()
 
     End Function
 
