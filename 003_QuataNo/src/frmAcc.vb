@@ -1106,6 +1106,7 @@ Friend Class frmAcc
             If SubHelpOnF Then
                 e.Handled = True            '' KeyUpイベントサブルーチンを引き継がない
                 Call CloseHhelp()
+                SubHelpOnF = False
             End If
             Exit Sub
         End If

@@ -554,6 +554,7 @@ Friend Class frmBGT
             If SubHelpOnF = True Then
                 e.Handled = True
                 CloseHhelp()
+                SubHelpOnF = False
                 Exit Sub
             End If
         Else

@@ -574,6 +574,7 @@ Partial Friend Class frmDiary
             If SubHelpOnF Then
                 e.Handled = True
                 CloseHhelp()
+                SubHelpOnF = False
             End If
             Exit Sub
         Else
@@ -757,6 +758,7 @@ Partial Friend Class frmDiary
             If SubHelpOnF Then
                 e.Handled = True
                 CloseHhelp()
+                SubHelpOnF = False
             End If
             Exit Sub
         Else
@@ -827,6 +829,7 @@ Partial Friend Class frmDiary
             If SubHelpOnF Then
                 e.Handled = True
                 CloseHhelp()
+                SubHelpOnF = False
             End If
             Exit Sub
         End If

@@ -83,6 +83,7 @@ Friend Class frmPr
             If SubHelpOnF = True Then
                 e.Handled = True
                 CloseHhelp()
+                SubHelpOnF = False
                 Exit Sub
             End If
         Else

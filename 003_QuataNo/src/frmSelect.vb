@@ -70,6 +70,7 @@ Friend Class frmSelect
             If SubHelpOnF Then
                 eventArgs.Handled = True
                 CloseHhelp()
+                SubHelpOnF = False
                 Exit Sub
             End If
         End If

@@ -1120,6 +1120,7 @@ Friend Class frmTBL
             If SubHelpOnF = True Then
                 eventArgs.Handled = True
                 CloseHhelp()
+                SubHelpOnF = False
             End If
             Exit Sub
         End If

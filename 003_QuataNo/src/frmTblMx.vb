@@ -968,6 +968,7 @@ Friend Class frmTblMx
             If SubHelpOnF Then
                 e.Handled = True
                 CloseHhelp()
+                SubHelpOnF = False
                 Exit Sub
             End If
         Else

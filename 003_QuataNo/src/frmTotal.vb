@@ -695,7 +695,7 @@ Friend Class frmTotal
         If e.Alt And wKey = System.Windows.Forms.Keys.F4 Then
             ' With help open, Alt+F4 closes only the help window. Otherwise the default close
             ' runs, and FormClosing turns it into a hide.
-            If SubHelpOnF Then e.Handled = True : CloseHhelp()
+            If SubHelpOnF Then e.Handled = True : CloseHhelp() : SubHelpOnF = False
             Exit Sub
         End If
         ' When not in function-key mode, F2 to F12 are ignored; Esc and F1 still work.
