@@ -435,7 +435,7 @@ Friend Class frmAcc
             SbrCallBack = ColorTranslator.FromOle(Color205.Msg2)
 
             FontSbr = Font205.FontSp
-            FontSbr2 = New Font(Font205.FontMp.Name, Font205.FontMp.Size, FontStyle.Bold)
+            If stsAccQ.Items.Count < TssAccQ Then FontSbr2 = New Font(Font205.FontMp.Name, Font205.FontMp.Size, FontStyle.Bold)
             With Me
                 'ステータスストリップコントロールのフォント/背景色/文字色設定
                 'まずはTssAccQステータスストリップコントロール / TssAccRegQ文字列ラベル件数分
