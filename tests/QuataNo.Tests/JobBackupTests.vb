@@ -2,7 +2,7 @@ Imports System.IO
 Imports QuataNo
 Imports QuataNo.Tests.UserCheckTests
 
-''' <summary>Back up and restore (jobs 25, 26): mdlSub.AllFileCopy of each kind to a folder and back.</summary>
+''' <summary>Back up and restore: mdlSub.AllFileCopy of each kind to a folder and back.</summary>
 Public Class JobBackupTests
 
     ''' <summary>User 1's folder: INIT, ACCOUNT, and cash with a table, two years of entries and a BU copy; a

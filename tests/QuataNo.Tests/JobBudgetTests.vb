@@ -2,7 +2,7 @@ Imports System.IO
 Imports QuataNo
 Imports QuataNo.Tests.UserCheckTests
 
-''' <summary>The budget (job 36): mdlBGT.BgtRgst with frmBGT, BgtWrite/BgtRead, the copy from last December, CheckBgtTotal.</summary>
+''' <summary>The budget: mdlBGT.BgtRgst with frmBGT, BgtWrite/BgtRead, the copy from last December, CheckBgtTotal.</summary>
 Public Class JobBudgetTests
 
     ''' <summary>Types text into the amount of row r of frmBGT and presses Enter (the grid's check runs), later, from the message loop.</summary>

@@ -2,7 +2,7 @@ Imports System.IO
 Imports QuataNo
 Imports QuataNo.Tests.UserCheckTests
 
-''' <summary>The diary (job 34): Hha_Diary.DiaryPrcs with frmDiary, PutDiaryData/GetDiaryData/DeleteDiaryData and the
+''' <summary>The diary: Hha_Diary.DiaryPrcs with frmDiary, PutDiaryData/GetDiaryData/DeleteDiaryData and the
 ''' mdlID index (DrIdYYYY.hhv).</summary>
 Public Class JobDiaryTests
 

@@ -191,7 +191,7 @@ Friend Module Job
     End Function
 End Module
 
-''' <summary>The entry grid (jobs 8, 9, 16-18): mdlIndt.CheckInData/Check1, InDtSort2, InsGridLine, DelGridLine.</summary>
+''' <summary>The entry grid: mdlIndt.CheckInData/Check1, InDtSort2, InsGridLine, DelGridLine.</summary>
 Public Class JobEntryTests
     Private Const Y As Short = mdlIndt.YearNm, M As Short = mdlIndt.MonthNm, D As Short = mdlIndt.DayNm,
         Itm As Short = mdlIndt.ItemNm, Inc As Short = mdlIndt.InMoneyNm, Out As Short = mdlIndt.OutMoneyNm, Bal As Short = mdlIndt.BlncNm

@@ -2,7 +2,7 @@ Imports System.IO
 Imports QuataNo
 Imports QuataNo.Tests.UserCheckTests
 
-''' <summary>Import from the old version (job 28): mdlSub.ConvTblData and ConvBgtData on old-format files made here
+''' <summary>Import from the old version: mdlSub.ConvTblData and ConvBgtData on old-format files made here
 ''' (items 20 in / 50 out, 70 breakdown and shop records of 50 names, budgets of 20 + 50 items).</summary>
 Public Class JobImportTests
 

@@ -2,7 +2,7 @@ Imports System.IO
 Imports QuataNo
 Imports QuataNo.Tests.UserCheckTests
 
-''' <summary>Transfers between accounts (job 24): the link items, mdlAcc.AccLinkPrcs/AccLinkWrite/AccLinkModify.</summary>
+''' <summary>Transfers between accounts: the link items, mdlAcc.AccLinkPrcs/AccLinkWrite/AccLinkModify.</summary>
 Public Class JobLinkTests
 
     ''' <summary>Cash (10,000) on the grid and one account みずほ銀行 (50,000), both from 2024/1/1, linking on.</summary>

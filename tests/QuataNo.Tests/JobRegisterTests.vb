@@ -2,7 +2,7 @@ Imports System.IO
 Imports QuataNo
 Imports QuataNo.Tests.UserCheckTests
 
-''' <summary>Register (jobs 37-39): accounts (mdlAcc.AccRgst with frmAcc), users (mdlPsn.PsnInfRgst with frmPsn) and the
+''' <summary>Register: accounts (mdlAcc.AccRgst with frmAcc), users (mdlPsn.PsnInfRgst with frmPsn) and the
 ''' options' two number fields (mdlIni.InitRgst, CheckIniData2).</summary>
 Public Class JobRegisterTests
 

@@ -2,7 +2,7 @@ Imports System.IO
 Imports QuataNo
 Imports QuataNo.Tests.UserCheckTests
 
-''' <summary>Item, breakdown and shop tables (jobs 10, 35): TblAdd, TblLearn, ListAdd/ListChng/ListDel/ListMove,
+''' <summary>Item, breakdown and shop tables: TblAdd, TblLearn, ListAdd/ListChng/ListDel/ListMove,
 ''' MxItemWrite/Read, BrkDnAllWrite/Read, ShopAllWrite/Read.</summary>
 Public Class JobTableTests
 
