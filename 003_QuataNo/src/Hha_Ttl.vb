@@ -157,23 +157,23 @@ Module Hha_Ttl
 
                 Dim Lnum1 As Short
                 Dim Lname As String
-                Dim Lwidth, Lheight As Single
+                Dim Lheight, Lwidth As Single
                 For Lnum1 = 0 To .ColumnCount - 1
                     If Lnum1 = 0 Then
                         Lname = MX.ItNameTitle
-                        GetStringSize(Grid(PLnum - 1), Lname, .Font.Name, .Font.Size, Lwidth, _
-                            Lheight, Drawing.FontStyle.Regular)
+                        GetStringSize(Grid(PLnum - 1), Lname, .Font.Name, .Font.Size, Lheight, _
+                            Lwidth, Drawing.FontStyle.Regular)
                     Else
-                        GetStringSize(Grid(PLnum - 1), New String("9"c, 11), .Font.Name, .DefaultCellStyle.Font.Size, Lwidth, Lheight, Drawing.FontStyle.Regular)
+                        GetStringSize(Grid(PLnum - 1), New String("9"c, 11), .Font.Name, .DefaultCellStyle.Font.Size, Lheight, Lwidth, Drawing.FontStyle.Regular)
                         Lname = MX.ItName(Lnum1 - 1)
                     End If
-                    ColWidth(Lnum1) = Lheight * 1.2
+                    ColWidth(Lnum1) = Lwidth * 1.2
                     ColTitle(Lnum1) = Lname
                     ColAlign(Lnum1) = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
                 Next
 
                 If InitFlag = 1 Then
-                    .SizeSet(ColWidth, Lwidth * 1.5, MxIdx, -1, -1, -1)
+                    .SizeSet(ColWidth, Lheight * 1.5, MxIdx, -1, -1, -1)
                 End If
                 Dim Row As Integer
 

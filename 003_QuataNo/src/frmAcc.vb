@@ -257,10 +257,10 @@ Friend Class frmAcc
         Call SetCtrlFont()
 
         '各種幅・高さを得る
-        Dim FontWidth As Integer
         Dim FontHeight As Integer
+        Dim FontWidth As Integer
         ' Measured after SetCtrlFont, so every size below follows the chosen font.
-        Call GetStringSize(Me, "A", Me.Font.Name, Me.Font.Size, FontWidth, FontHeight, FontStyle.Regular)
+        Call GetStringSize(Me, "A", Me.Font.Name, Me.Font.Size, FontHeight, FontWidth, FontStyle.Regular)
 
         '******************************
         '*      描画位置とサイズの設定
@@ -274,12 +274,12 @@ Friend Class frmAcc
         Dim Work2 As Integer
 
         ' Margins scale with the measured "A". Example with FontWidth 7 and FontHeight 12:
-        ' FormTopMgn 7, FormLeftMgn 36, FrameTopMgn 24, FrameLeftMgn 48.
-        FormTopMgn = FontWidth * 1
-        FormLeftMgn = FontHeight * 3
+        ' FormTopMgn 12, FormLeftMgn 21, FrameTopMgn 14, FrameLeftMgn 28.
+        FormTopMgn = FontHeight * 1
+        FormLeftMgn = FontWidth * 3
         BtnWidth = BsBtnWidth                                   '機能ボタンの幅（初期値設定）
         BtnHeight = BsBtnHeight                                 '機能ボタンの高さ（初期値設定）
-        FrameTopMgn = FontHeight * 2
+        FrameTopMgn = FontWidth * 2
         FrameLeftMgn = FrameTopMgn * 2
         Work2 = 0                                  '機能ボタン間隔
 
@@ -287,16 +287,16 @@ Friend Class frmAcc
         '*      うら書きボタン
         '******************************
         With lstAcc
-            ' With the same example the list is 360 by 105, at Left 24 and Top 48.
-            .Width = FontHeight * 30
-            .Height = FontWidth * 15
+            ' With the same example the list is 210 by 180, at Left 14 and Top 28.
+            .Width = FontWidth * 30
+            .Height = FontHeight * 15
             .Top = FrameLeftMgn
             .Left = FrameTopMgn
         End With
 
         With txtAcc
             .Width = lstAcc.Width
-            .Height = CInt(FontWidth * 1.7)
+            .Height = CInt(FontHeight * 1.7)
             ' Work2 is still 0 here, so the box sits directly under the list; Work2 is reused as a
             ' margin below.
             .Top = lstAcc.Top + lstAcc.Height + Work2
@@ -304,11 +304,11 @@ Friend Class frmAcc
         End With
 
         With fraAcc
-            Work2 = CInt(FontHeight * 0.6)
-            ' Equal margins on both sides: 360 + 2 × 24 = 408.
+            Work2 = CInt(FontWidth * 0.6)
+            ' Equal margins on both sides: 210 + 2 × 14 = 238.
             .Width = lstAcc.Width + lstAcc.Left * 2
             .Height = txtAcc.Bottom + FrameTopMgn
-            ' Example: Work2 = CInt(12 × 0.6) = 7, so Top = CInt(4.9) = 5.
+            ' Example: Work2 = CInt(7 × 0.6) = 4, so Top = CInt(2.8) = 3.
             .Top = CInt(Work2 * 0.7)
             .Left = Work2
         End With

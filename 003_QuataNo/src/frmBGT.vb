@@ -180,10 +180,10 @@ Friend Class frmBGT
         Dim GridBinding As BindingContext = Dgrid.BindingContext, GridHandle As IntPtr = Dgrid.Handle
         Me.Icon = MainIcon
         SetCtrlFont()
-        Dim strWidth As Integer, strHeight As Integer
-        GetStringSize(Me, "A", Me.Font.Name, Me.Font.Size, strWidth, strHeight, FontStyle.Regular)
-        Dim HelpMargin As Integer = strWidth * 1
-        Dim ButtonMargin As Integer = strHeight * 3
+        Dim strHeight As Integer, strWidth As Integer
+        GetStringSize(Me, "A", Me.Font.Name, Me.Font.Size, strHeight, strWidth, FontStyle.Regular)
+        Dim HelpMargin As Integer = strHeight * 1
+        Dim ButtonMargin As Integer = strWidth * 3
         Dim ButtonWidth As Short = BsBtnWidth
         Dim ButtonHeight As Short = BsBtnHeight
         BgtGridSet(Dgrid, DgridT, Font205)
@@ -237,10 +237,10 @@ Friend Class frmBGT
         ' Size and position are set only in the Normal state, so a maximized or minimized window
         ' keeps its state.
         If Me.WindowState = FormWindowState.Normal Then
-            Me.Height = [STop] + strWidth
+            Me.Height = [STop] + strHeight
             Me.Height = Me.Height + SbarHeight + WinTitleHeight + WinFrameWidth '多少大きいほうが良い 161108
-            ' The width is the grid plus three text heights of margin on each side, e.g. 260 + 2 ×
-            ' 36 when strHeight is 12, plus the frames.
+            ' The width is the grid plus three character widths of margin on each side, e.g. 260 + 2 ×
+            ' 21 when strWidth is 7, plus the frames.
             Me.Width = Dgrid.Width + ButtonMargin * 2 + WinFrameWidth * 2 '多少大きいほうが良い
             CenterForm2(Me, frmMain)
         End If

@@ -128,7 +128,7 @@ Partial Friend Class frmDiary
         Dim txtMgt As Integer = 20 'テキスト上端マージン
         Dim txtMgr As Integer = 20 'テキスト右端マージン
 
-        Dim Btm, Lft, X1, Y1, tx, ty, hgh, wdh As Integer
+        Dim Btm, Lft, X1, Y1, ty, tx, hgh, wdh As Integer
         Dim Pw As Short
 
         Icon = MainIcon
@@ -140,7 +140,7 @@ Partial Friend Class frmDiary
         '初期のループでフォント、色情報を渡す。
 
         SetCtrlFont()
-        GetStringSize(Me, "漢", Me.Font.Name, Me.Font.Size, tx, ty, FontStyle.Regular)
+        GetStringSize(Me, "漢", Me.Font.Name, Me.Font.Size, ty, tx, FontStyle.Regular)
         ' fResizeF stays 1 while the saved size is applied. This stops frmDiary_Resize from
         ' running ResizeSet before rtfData is positioned.
         fResizeF = 1
@@ -167,11 +167,11 @@ Partial Friend Class frmDiary
         fResizeF = 0
 
         '日付選択エリア
-        Pw = ty * 6
-        ' For example, with ty = 12, Pw is 72. It becomes 84 when IoDspSize is negative.
-        If IT.IoDspSize < 0 Then Pw = Pw + ty
+        Pw = tx * 6
+        ' For example, with tx = 12, Pw is 72. It becomes 84 when IoDspSize is negative.
+        If IT.IoDspSize < 0 Then Pw = Pw + tx
 
-        Btm = tlsSel.Bottom + tx
+        Btm = tlsSel.Bottom + ty
         If FkeySelF = 0 Then
             Img = My.Resources.Calendar_schedule
         Else
@@ -246,23 +246,23 @@ Partial Friend Class frmDiary
         With lblTitle
             .AutoSize = True
             .Text = "タイトル"
-            .Left = Lft + ty
+            .Left = Lft + tx
             .Top = Btm - .Height - 3
             Lft = .Right
         End With
 
         With txtTitle
-            ' Pads the title by 30% of tx above and below. For example, tx = 12 gives Y1 = 4 and a
+            ' Pads the title by 30% of ty above and below. For example, ty = 12 gives Y1 = 4 and a
             ' height of 20.
-            Y1 = CInt(tx * 0.3)
+            Y1 = CInt(ty * 0.3)
 
             .SendToBack()
             .AutoSize = False
 
             .BorderStyle = BorderStyle.FixedSingle
             .TextAlign = HorizontalAlignment.Left
-            .Height = tx + (Y1 * 2)
-            .Width = ty * 20
+            .Height = ty + (Y1 * 2)
+            .Width = tx * 20
             .Left = Lft + 2
             .Top = Btm - .Height
             TextBoxPadding(txtTitle, Y1, Y1)
@@ -326,7 +326,7 @@ Partial Friend Class frmDiary
     End Sub
     Private Sub OnePtHelpSet(ByVal picInt As Short)
         Dim nm0 As String, Img As Image, W1 As Integer = BsBtnWidth, H1 As Integer = BsBtnHeight
-        Dim M1 As Integer, H2 As Integer, W2 As Integer
+        Dim M1 As Integer, W2 As Integer, H2 As Integer
 
         If FkeySelF = 0 Then
             Img = My.Resources.Help
@@ -351,7 +351,7 @@ Partial Friend Class frmDiary
                 .Visible = True
                 .Parent = picHelpFrame
 
-                GetStringSize(lblOnePtHelp, "漢", .Font.Name, .Font.Size, W2, H2, FontStyle.Regular)
+                GetStringSize(lblOnePtHelp, "漢", .Font.Name, .Font.Size, H2, W2, FontStyle.Regular)
                 If IT.IoDspSize >= 0 Then
                     .Padding = New Padding(0, 2, 0, 0)
                     tgw = 0
@@ -366,8 +366,8 @@ Partial Friend Class frmDiary
                 GetStringSize(lblOnePtHelp, .Text, .Font.Name, .Font.Size, M1, txw, FontStyle.Regular)
                 ' The label is as wide as its text plus two measured character sizes plus tgw,
                 ' which is 5 when IoDspSize is negative.
-                .Width = txw + H2 * 2 + tgw
-                .Height = W2 * 2
+                .Width = txw + W2 * 2 + tgw
+                .Height = H2 * 2
 
                 .Top = 1
                 .Left = W1

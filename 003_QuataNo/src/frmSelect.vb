@@ -192,14 +192,13 @@ Eof:
         Dim wd(Dgrid.ColumnCount - 1) As Integer
         Dim Hd(Dgrid.ColumnCount - 1) As String
         Dim Aln(Dgrid.ColumnCount - 1) As DataGridViewContentAlignment
-        Dim StrW2, StrH2, MaxWd As Integer
+        Dim StrH2, StrW2, MaxWd As Integer
         MaxWd = 0
         For i = 1 To SelQ
-            ' StrH2 sits in the output slot that fills StrW in the call above, so MaxWd keeps the
-            ' widest item text, not the tallest.
-            GetStringSize(Dgrid, Sel(i - 1), Dgrid.Font.Name, Dgrid.Font.Size, StrW2, StrH2, System.Drawing.FontStyle.Regular)
-            If StrH2 > MaxWd Then
-                MaxWd = StrH2
+            ' MaxWd keeps the widest item text.
+            GetStringSize(Dgrid, Sel(i - 1), Dgrid.Font.Name, Dgrid.Font.Size, StrH2, StrW2, System.Drawing.FontStyle.Regular)
+            If StrW2 > MaxWd Then
+                MaxWd = StrW2
             End If
         Next
         ' Adds five "A" widths of padding to the widest item. With StrW 6 that is 30 pixels.

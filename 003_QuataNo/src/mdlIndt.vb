@@ -290,7 +290,7 @@ Module mdlIndt
 
     Private Sub InDtInit()                          ' ﾌｫｰﾑ初期化
 
-        Dim tw As Integer, th As Integer            ' フォントのサイズ設定用
+        Dim th As Integer, tw As Integer            ' フォントのサイズ設定用
         Dim Dsh(5) As Button            ' ダミーのボタン
         Dim ColSize() As Integer       ' 列の幅
         Dim ColName() As String        ' 列の名前
@@ -306,7 +306,7 @@ Module mdlIndt
         Win.Dgrid.Visible = False           ' 表示を消す 操作時に時間の掛かる部分
 
         SetCtrlFont()                                        ' 文字サイズの取得 
-        GetStringSize(Win, "A", Win.Font.Name, Win.Font.Size, tw, th, FontStyle.Regular)
+        GetStringSize(Win, "A", Win.Font.Name, Win.Font.Size, th, tw, FontStyle.Regular)
 
         ' Dgridの入力定型行数等を設定する。 
 
@@ -353,8 +353,8 @@ Module mdlIndt
             For col = 0 To .ColumnCount - 1 - 2          ' 最後の2列は列幅 0
                 If FitNm Then
                     GetStringSize(Dg, MX.ItName(col), _
-                         .Font.Name, .Font.Size, w1, h1, FontStyle.Regular)
-                    ColSize(col) = .GetOffsetCellWidth(h1) + 5      ' spaces of cell
+                         .Font.Name, .Font.Size, h1, w1, FontStyle.Regular)
+                    ColSize(col) = .GetOffsetCellWidth(w1) + 5      ' spaces of cell
                 Else
                     ColSize(col) = IT.IoItWidth(col)
                 End If
@@ -382,7 +382,7 @@ Module mdlIndt
             .Columns(.ColumnCount - 1).Visible = False
 
             ' 列の巾と行の高さの表示
-            .SizeSet(ColSize, CInt(tw * 1.3), MX.DspLinQ, CInt(tw * 1.5), -1, -1)
+            .SizeSet(ColSize, CInt(th * 1.3), MX.DspLinQ, CInt(th * 1.5), -1, -1)
 
             .HdTitleSet(ColName, Nothing, Nothing)                    ' 列見出しを表示する。
 

@@ -448,7 +448,7 @@ Module mdlIni
 		Dim Dtl As frmINI
 		Dtl = frmINI
 
-		Dim Fwidth As Integer, Fheigh As Integer
+		Dim Fheigh As Integer, Fwidth As Integer
 		Dim BtnWidth As Integer, BtnHeight As Integer
 		Dim BtnDistance As Integer     'ボタン距離
 		Dim TextMsgDistance As Integer '文字列の幅
@@ -473,7 +473,7 @@ Module mdlIni
 					.Parent = Dtl.picHelpFrame
 					' The size of one full-width character measured here is the unit for the label
 					' size below.
-					GetStringSize(Dtl.lblOnePtHelp, "漢", .Font.Name, .Font.Size, Fwidth, Fheigh)
+					GetStringSize(Dtl.lblOnePtHelp, "漢", .Font.Name, .Font.Size, Fheigh, Fwidth)
 					' Negative display sizes drop the top padding and add 5 to the label width.
 					If mdlMain.IT.IoDspSize >= 0 Then
 						.Padding = New Padding(0, 2, 0, 0)
@@ -485,8 +485,8 @@ Module mdlIni
 					.Text = " 該当項目を設定して、[登録]ボタンを押す" & vbNewLine & _
 					" （中止＝[ESC]:ページ切替＝[Page]ｷｰ ）"
 					GetStringSize(Dtl.lblOnePtHelp, .Text, .Font.Name, .Font.Size, TextMsgDistance, TextAreaDistance)
-					.Width = TextAreaDistance + Fheigh * 2 + LblDistance
-					.Height = Fwidth * 2
+					.Width = TextAreaDistance + Fwidth * 2 + LblDistance
+					.Height = Fheigh * 2
 					.Top = 1
 					.Left = BtnWidth
 
