@@ -13,13 +13,13 @@ Public Class StartTests
         Return root
     End Function
 
-    ''' <summary>003_QuataNo in the repository (the test runs from tests/QuataNo.Tests/bin/…).</summary>
+    ''' <summary>QuataNo in the repository (the test runs from tests/QuataNo.Tests/bin/…).</summary>
     Private Shared Function AppDir() As String
         Dim d = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         Do Until File.Exists(Path.Combine(d.FullName, "QuataNo.sln"))
             d = d.Parent
         Loop
-        Return Path.Combine(d.FullName, "003_QuataNo")
+        Return Path.Combine(d.FullName, "QuataNo")
     End Function
 
     <Fact> Public Sub ShippedTablesGiveTheirItemsAndEmptyTablesGetOneDefaultEntry()

@@ -7,7 +7,7 @@ src="$here/src"
 bin="$src/bin/Debug/net48"
 
 # ビルド（実行ファイルがないか、ソースの方が新しいとき）
-if [ ! -f "$bin/QuataNo.exe" ] || [ -n "$(find "$src" "$here/../001_FlatCombo/src" "$here/../002_DataGrid205/src" \
+if [ ! -f "$bin/QuataNo.exe" ] || [ -n "$(find "$src" "$here/../FlatCombo/src" "$here/../DataGrid205/src" \
      -path '*/obj' -prune -o -path '*/bin' -prune -o \
      \( -name '*.vb' -o -name '*.resx' -o -name '*.vbproj' \) -newer "$bin/QuataNo.exe" -print -quit)" ]; then
   (cd "$src" && dotnet build -nologo -v q)
