@@ -95,6 +95,12 @@ Partial Friend Class frmMain
 
         Dim i2 As Short, ptr As System.Drawing.Image, butp As String
         If BtnFlag Then
+            ' The buttons of an earlier call are released (and so leave picMENU) before the new set.
+            If cmdMenu IsNot Nothing Then
+                For Each OldBtn As Button In cmdMenu
+                    OldBtn.Dispose()
+                Next
+            End If
             ReDim cmdMenu(4)
             For i2 = 0 To 4
                 cmdMenu(i2) = New System.Windows.Forms.Button
@@ -136,15 +142,9 @@ Partial Friend Class frmMain
                 End Select
             Next
             picMENU.Visible = True
-            ' Clear drops buttons from any earlier FormInit call. AddRange then adds the new set
-            ' in array order.
-            Dim oldCtl(picMENU.Controls.Count - 1) As System.Windows.Forms.Control
-            picMENU.Controls.CopyTo(oldCtl, 0)
+            ' Clear and AddRange put the new set in array order.
             picMENU.Controls.Clear()
             picMENU.Controls.AddRange(cmdMenu)
-            For Each oc As System.Windows.Forms.Control In oldCtl
-                If Array.IndexOf(cmdMenu, oc) < 0 Then oc.Dispose()
-            Next
 
             ReDim cmdTool(1)
             For i2 = 0 To 1
